@@ -1,0 +1,650 @@
+using System;
+using System.Runtime.CompilerServices;
+using System.Runtime.InteropServices;
+
+namespace EvvoDor
+{
+	[ClassInterface(ClassInterfaceType.None)]
+	internal sealed class _IEvvotraZIPCtrlEvents_SinkHelper : _IEvvotraZIPCtrlEvents
+	{
+		/// <summary>
+		/// Set to the Advise cookie once the helper is connected. It stays 0 until then.
+		/// </summary>
+		public int m_dwCookie;
+
+		public _IEvvotraZIPCtrlEvents_ChangeDiskEventHandler m_ChangeDiskDelegate;
+
+		public _IEvvotraZIPCtrlEvents_GetDataEventHandler m_GetDataDelegate;
+
+		public _IEvvotraZIPCtrlEvents_UnzipPreprocessFileEventHandler m_UnzipPreprocessFileDelegate;
+
+		public _IEvvotraZIPCtrlEvents_ZipPreprocessFileEventHandler m_ZipPreprocessFileDelegate;
+
+		public _IEvvotraZIPCtrlEvents_OverallStatusEventHandler m_OverallStatusDelegate;
+
+		public _IEvvotraZIPCtrlEvents_DataInEventHandler m_DataInDelegate;
+
+		public _IEvvotraZIPCtrlEvents_StatusEventHandler m_StatusDelegate;
+
+		/// <summary>
+		/// The ref arguments are passed straight through, so values the handler writes flow back to
+		/// the component. The other event methods below work the same way.
+		/// </summary>
+		public void ChangeDisk(string args0, int args1, int args2, ref int args3)
+		{
+			if (this.m_ChangeDiskDelegate != null)
+			{
+				this.m_ChangeDiskDelegate(args0, args1, args2, ref args3);
+			}
+		}
+
+		public void GetData(string args0, ref object args1, ref int args2)
+		{
+			if (this.m_GetDataDelegate != null)
+			{
+				this.m_GetDataDelegate(args0, ref args1, ref args2);
+			}
+		}
+
+		public void UnzipPreprocessFile(ref string args0, ref DateTime args1, ref int args2, ref int args3)
+		{
+			if (this.m_UnzipPreprocessFileDelegate != null)
+			{
+				this.m_UnzipPreprocessFileDelegate(ref args0, ref args1, ref args2, ref args3);
+			}
+		}
+
+		public void ZipPreprocessFile(ref string args0, ref DateTime args1, ref int args2, ref string args3, ref int args4)
+		{
+			if (this.m_ZipPreprocessFileDelegate != null)
+			{
+				this.m_ZipPreprocessFileDelegate(ref args0, ref args1, ref args2, ref args3, ref args4);
+			}
+		}
+
+		public void OverallStatus(string args0, int args1, ref int args2)
+		{
+			if (this.m_OverallStatusDelegate != null)
+			{
+				this.m_OverallStatusDelegate(args0, args1, ref args2);
+			}
+		}
+
+		public void DataIn(string args0, int args1, object args2, ref int args3, int args4)
+		{
+			if (this.m_DataInDelegate != null)
+			{
+				this.m_DataInDelegate(args0, args1, args2, ref args3, args4);
+			}
+		}
+
+		public void Status(string args0, int args1, ref int args2)
+		{
+			if (this.m_StatusDelegate != null)
+			{
+				this.m_StatusDelegate(args0, args1, ref args2);
+			}
+		}
+
+		/// <summary>
+		/// A new helper forwards nothing until the provider sets one delegate field.
+		/// </summary>
+		internal _IEvvotraZIPCtrlEvents_SinkHelper()
+		{
+			this.m_dwCookie = 0;
+			this.m_ChangeDiskDelegate = null;
+			this.m_GetDataDelegate = null;
+			this.m_UnzipPreprocessFileDelegate = null;
+			this.m_ZipPreprocessFileDelegate = null;
+			this.m_OverallStatusDelegate = null;
+			this.m_DataInDelegate = null;
+			this.m_StatusDelegate = null;
+		}
+	}
+	internal sealed partial class _IEvvotraZIPCtrlEvents_EventProvider : _IEvvotraZIPCtrlEvents_Event, IDisposable
+	{
+		/// <summary>
+		/// Source of the connection point, set once by the constructor and kept for the provider's
+		/// lifetime, so Init can run again after the last handler is removed.
+		/// </summary>
+		private System.Runtime.InteropServices.UCOMIConnectionPointContainer m_ConnectionPointContainer;
+
+		/// <summary>
+		/// One sink helper per attached handler. It is null until the first add and again after the
+		/// last remove.
+		/// </summary>
+		private System.Collections.ArrayList m_aEventSinkHelpers;
+
+		private System.Runtime.InteropServices.UCOMIConnectionPoint m_ConnectionPoint;
+
+		/// <summary>
+		/// Lazily finds the connection point and starts an empty helper list. It runs only when
+		/// m_ConnectionPoint is null, on the first add and after the last remove.
+		/// </summary>
+		private void Init()
+		{
+			System.Runtime.InteropServices.UCOMIConnectionPoint cP = null;
+			Guid guid = new Guid(new byte[]
+			{
+				175,
+				140,
+				32,
+				34,
+				211,
+				34,
+				213,
+				17,
+				148,
+				217,
+				152,
+				217,
+				234,
+				200,
+				76,
+				112
+			});
+			// The byte array is the interface ID of the outgoing event interface. The component
+			// hands back the connection point that fires those events.
+			this.m_ConnectionPointContainer.FindConnectionPoint(ref guid, out cP);
+			this.m_ConnectionPoint = cP;
+			this.m_aEventSinkHelpers = new System.Collections.ArrayList();
+		}
+
+		public void add_ChangeDisk(_IEvvotraZIPCtrlEvents_ChangeDiskEventHandler handler)
+		{
+			// Locking on the provider serializes adds and removes. Init, Advise and the list
+			// update therefore happen as one step.
+			lock (this)
+			{
+				if (this.m_ConnectionPoint == null)
+				{
+					this.Init();
+				}
+				// Each handler gets its own helper and its own Advise connection, so the component
+				// calls every helper for every event. Only this helper's one non-null delegate
+				// field makes it react.
+				_IEvvotraZIPCtrlEvents_SinkHelper iEvvotraZIPCtrlEvents_SinkHelper = new _IEvvotraZIPCtrlEvents_SinkHelper();
+				int dwCookie;
+				// Advise runs before the helper is stored. If Advise throws, the list and the
+				// handler are left untouched.
+				this.m_ConnectionPoint.Advise(iEvvotraZIPCtrlEvents_SinkHelper, out dwCookie);
+				// The cookie is the only handle Unadvise accepts, so it must be kept with the
+				// helper.
+				iEvvotraZIPCtrlEvents_SinkHelper.m_dwCookie = dwCookie;
+				iEvvotraZIPCtrlEvents_SinkHelper.m_ChangeDiskDelegate = handler;
+				this.m_aEventSinkHelpers.Add(iEvvotraZIPCtrlEvents_SinkHelper);
+			}
+		}
+
+		/// <summary>
+		/// Removes the first helper whose delegate equals the handler. A handler added twice holds
+		/// two connections and needs two removals. A handler never added does nothing.
+		/// </summary>
+		public void remove_ChangeDisk(_IEvvotraZIPCtrlEvents_ChangeDiskEventHandler handler)
+		{
+			lock (this)
+			{
+				// The count is taken before RemoveAt. A value of 1 therefore means the list has
+				// just become empty.
+				int count = this.m_aEventSinkHelpers.Count;
+				for (int i = 0; i < count; i++)
+				{
+					_IEvvotraZIPCtrlEvents_SinkHelper iEvvotraZIPCtrlEvents_SinkHelper = (_IEvvotraZIPCtrlEvents_SinkHelper)this.m_aEventSinkHelpers[i];
+					if (iEvvotraZIPCtrlEvents_SinkHelper.m_ChangeDiskDelegate != null && iEvvotraZIPCtrlEvents_SinkHelper.m_ChangeDiskDelegate.Equals(handler))
+					{
+						// The helper leaves the list before Unadvise. If Unadvise throws, the list
+						// no longer holds a helper whose cookie may still be live.
+						this.m_aEventSinkHelpers.RemoveAt(i);
+						this.m_ConnectionPoint.Unadvise(iEvvotraZIPCtrlEvents_SinkHelper.m_dwCookie);
+						// Once the last helper is gone, the connection point and list are dropped,
+						// so the next add runs Init again and fetches a fresh connection point.
+						if (count == 1)
+						{
+							this.m_ConnectionPoint = null;
+							this.m_aEventSinkHelpers = null;
+						}
+						// The list was changed and the loop bound is stale. Stopping here keeps
+						// the loop from indexing past the shortened list.
+						break;
+					}
+				}
+			}
+		}
+
+		public void add_GetData(_IEvvotraZIPCtrlEvents_GetDataEventHandler handler)
+		{
+			lock (this)
+			{
+				if (this.m_ConnectionPoint == null)
+				{
+					this.Init();
+				}
+				_IEvvotraZIPCtrlEvents_SinkHelper iEvvotraZIPCtrlEvents_SinkHelper = new _IEvvotraZIPCtrlEvents_SinkHelper();
+				int dwCookie;
+				this.m_ConnectionPoint.Advise(iEvvotraZIPCtrlEvents_SinkHelper, out dwCookie);
+				iEvvotraZIPCtrlEvents_SinkHelper.m_dwCookie = dwCookie;
+				iEvvotraZIPCtrlEvents_SinkHelper.m_GetDataDelegate = handler;
+				this.m_aEventSinkHelpers.Add(iEvvotraZIPCtrlEvents_SinkHelper);
+			}
+		}
+
+		public void remove_GetData(_IEvvotraZIPCtrlEvents_GetDataEventHandler handler)
+		{
+			lock (this)
+			{
+				int count = this.m_aEventSinkHelpers.Count;
+				for (int i = 0; i < count; i++)
+				{
+					_IEvvotraZIPCtrlEvents_SinkHelper iEvvotraZIPCtrlEvents_SinkHelper = (_IEvvotraZIPCtrlEvents_SinkHelper)this.m_aEventSinkHelpers[i];
+					if (iEvvotraZIPCtrlEvents_SinkHelper.m_GetDataDelegate != null && iEvvotraZIPCtrlEvents_SinkHelper.m_GetDataDelegate.Equals(handler))
+					{
+						this.m_aEventSinkHelpers.RemoveAt(i);
+						this.m_ConnectionPoint.Unadvise(iEvvotraZIPCtrlEvents_SinkHelper.m_dwCookie);
+						if (count == 1)
+						{
+							this.m_ConnectionPoint = null;
+							this.m_aEventSinkHelpers = null;
+						}
+						break;
+					}
+				}
+			}
+		}
+
+		public void add_UnzipPreprocessFile(_IEvvotraZIPCtrlEvents_UnzipPreprocessFileEventHandler handler)
+		{
+			lock (this)
+			{
+				if (this.m_ConnectionPoint == null)
+				{
+					this.Init();
+				}
+				_IEvvotraZIPCtrlEvents_SinkHelper iEvvotraZIPCtrlEvents_SinkHelper = new _IEvvotraZIPCtrlEvents_SinkHelper();
+				int dwCookie;
+				this.m_ConnectionPoint.Advise(iEvvotraZIPCtrlEvents_SinkHelper, out dwCookie);
+				iEvvotraZIPCtrlEvents_SinkHelper.m_dwCookie = dwCookie;
+				iEvvotraZIPCtrlEvents_SinkHelper.m_UnzipPreprocessFileDelegate = handler;
+				this.m_aEventSinkHelpers.Add(iEvvotraZIPCtrlEvents_SinkHelper);
+			}
+		}
+
+		public void remove_UnzipPreprocessFile(_IEvvotraZIPCtrlEvents_UnzipPreprocessFileEventHandler handler)
+		{
+			lock (this)
+			{
+				int count = this.m_aEventSinkHelpers.Count;
+				for (int i = 0; i < count; i++)
+				{
+					_IEvvotraZIPCtrlEvents_SinkHelper iEvvotraZIPCtrlEvents_SinkHelper = (_IEvvotraZIPCtrlEvents_SinkHelper)this.m_aEventSinkHelpers[i];
+					if (iEvvotraZIPCtrlEvents_SinkHelper.m_UnzipPreprocessFileDelegate != null && iEvvotraZIPCtrlEvents_SinkHelper.m_UnzipPreprocessFileDelegate.Equals(handler))
+					{
+						this.m_aEventSinkHelpers.RemoveAt(i);
+						this.m_ConnectionPoint.Unadvise(iEvvotraZIPCtrlEvents_SinkHelper.m_dwCookie);
+						if (count == 1)
+						{
+							this.m_ConnectionPoint = null;
+							this.m_aEventSinkHelpers = null;
+						}
+						break;
+					}
+				}
+			}
+		}
+
+		public void add_ZipPreprocessFile(_IEvvotraZIPCtrlEvents_ZipPreprocessFileEventHandler handler)
+		{
+			lock (this)
+			{
+				if (this.m_ConnectionPoint == null)
+				{
+					this.Init();
+				}
+				_IEvvotraZIPCtrlEvents_SinkHelper iEvvotraZIPCtrlEvents_SinkHelper = new _IEvvotraZIPCtrlEvents_SinkHelper();
+				int dwCookie;
+				this.m_ConnectionPoint.Advise(iEvvotraZIPCtrlEvents_SinkHelper, out dwCookie);
+				iEvvotraZIPCtrlEvents_SinkHelper.m_dwCookie = dwCookie;
+				iEvvotraZIPCtrlEvents_SinkHelper.m_ZipPreprocessFileDelegate = handler;
+				this.m_aEventSinkHelpers.Add(iEvvotraZIPCtrlEvents_SinkHelper);
+			}
+		}
+
+		public void remove_ZipPreprocessFile(_IEvvotraZIPCtrlEvents_ZipPreprocessFileEventHandler handler)
+		{
+			lock (this)
+			{
+				int count = this.m_aEventSinkHelpers.Count;
+				for (int i = 0; i < count; i++)
+				{
+					_IEvvotraZIPCtrlEvents_SinkHelper iEvvotraZIPCtrlEvents_SinkHelper = (_IEvvotraZIPCtrlEvents_SinkHelper)this.m_aEventSinkHelpers[i];
+					if (iEvvotraZIPCtrlEvents_SinkHelper.m_ZipPreprocessFileDelegate != null && iEvvotraZIPCtrlEvents_SinkHelper.m_ZipPreprocessFileDelegate.Equals(handler))
+					{
+						this.m_aEventSinkHelpers.RemoveAt(i);
+						this.m_ConnectionPoint.Unadvise(iEvvotraZIPCtrlEvents_SinkHelper.m_dwCookie);
+						if (count == 1)
+						{
+							this.m_ConnectionPoint = null;
+							this.m_aEventSinkHelpers = null;
+						}
+						break;
+					}
+				}
+			}
+		}
+
+		public void add_OverallStatus(_IEvvotraZIPCtrlEvents_OverallStatusEventHandler handler)
+		{
+			lock (this)
+			{
+				if (this.m_ConnectionPoint == null)
+				{
+					this.Init();
+				}
+				_IEvvotraZIPCtrlEvents_SinkHelper iEvvotraZIPCtrlEvents_SinkHelper = new _IEvvotraZIPCtrlEvents_SinkHelper();
+				int dwCookie;
+				this.m_ConnectionPoint.Advise(iEvvotraZIPCtrlEvents_SinkHelper, out dwCookie);
+				iEvvotraZIPCtrlEvents_SinkHelper.m_dwCookie = dwCookie;
+				iEvvotraZIPCtrlEvents_SinkHelper.m_OverallStatusDelegate = handler;
+				this.m_aEventSinkHelpers.Add(iEvvotraZIPCtrlEvents_SinkHelper);
+			}
+		}
+
+		public void remove_OverallStatus(_IEvvotraZIPCtrlEvents_OverallStatusEventHandler handler)
+		{
+			lock (this)
+			{
+				int count = this.m_aEventSinkHelpers.Count;
+				for (int i = 0; i < count; i++)
+				{
+					_IEvvotraZIPCtrlEvents_SinkHelper iEvvotraZIPCtrlEvents_SinkHelper = (_IEvvotraZIPCtrlEvents_SinkHelper)this.m_aEventSinkHelpers[i];
+					if (iEvvotraZIPCtrlEvents_SinkHelper.m_OverallStatusDelegate != null && iEvvotraZIPCtrlEvents_SinkHelper.m_OverallStatusDelegate.Equals(handler))
+					{
+						this.m_aEventSinkHelpers.RemoveAt(i);
+						this.m_ConnectionPoint.Unadvise(iEvvotraZIPCtrlEvents_SinkHelper.m_dwCookie);
+						if (count == 1)
+						{
+							this.m_ConnectionPoint = null;
+							this.m_aEventSinkHelpers = null;
+						}
+						break;
+					}
+				}
+			}
+		}
+
+		public void add_DataIn(_IEvvotraZIPCtrlEvents_DataInEventHandler handler)
+		{
+			lock (this)
+			{
+				if (this.m_ConnectionPoint == null)
+				{
+					this.Init();
+				}
+				_IEvvotraZIPCtrlEvents_SinkHelper iEvvotraZIPCtrlEvents_SinkHelper = new _IEvvotraZIPCtrlEvents_SinkHelper();
+				int dwCookie;
+				this.m_ConnectionPoint.Advise(iEvvotraZIPCtrlEvents_SinkHelper, out dwCookie);
+				iEvvotraZIPCtrlEvents_SinkHelper.m_dwCookie = dwCookie;
+				iEvvotraZIPCtrlEvents_SinkHelper.m_DataInDelegate = handler;
+				this.m_aEventSinkHelpers.Add(iEvvotraZIPCtrlEvents_SinkHelper);
+			}
+		}
+
+		public void remove_DataIn(_IEvvotraZIPCtrlEvents_DataInEventHandler handler)
+		{
+			lock (this)
+			{
+				int count = this.m_aEventSinkHelpers.Count;
+				for (int i = 0; i < count; i++)
+				{
+					_IEvvotraZIPCtrlEvents_SinkHelper iEvvotraZIPCtrlEvents_SinkHelper = (_IEvvotraZIPCtrlEvents_SinkHelper)this.m_aEventSinkHelpers[i];
+					if (iEvvotraZIPCtrlEvents_SinkHelper.m_DataInDelegate != null && iEvvotraZIPCtrlEvents_SinkHelper.m_DataInDelegate.Equals(handler))
+					{
+						this.m_aEventSinkHelpers.RemoveAt(i);
+						this.m_ConnectionPoint.Unadvise(iEvvotraZIPCtrlEvents_SinkHelper.m_dwCookie);
+						if (count == 1)
+						{
+							this.m_ConnectionPoint = null;
+							this.m_aEventSinkHelpers = null;
+						}
+						break;
+					}
+				}
+			}
+		}
+
+		public void add_Status(_IEvvotraZIPCtrlEvents_StatusEventHandler handler)
+		{
+			lock (this)
+			{
+				if (this.m_ConnectionPoint == null)
+				{
+					this.Init();
+				}
+				_IEvvotraZIPCtrlEvents_SinkHelper iEvvotraZIPCtrlEvents_SinkHelper = new _IEvvotraZIPCtrlEvents_SinkHelper();
+				int dwCookie;
+				this.m_ConnectionPoint.Advise(iEvvotraZIPCtrlEvents_SinkHelper, out dwCookie);
+				iEvvotraZIPCtrlEvents_SinkHelper.m_dwCookie = dwCookie;
+				iEvvotraZIPCtrlEvents_SinkHelper.m_StatusDelegate = handler;
+				this.m_aEventSinkHelpers.Add(iEvvotraZIPCtrlEvents_SinkHelper);
+			}
+		}
+
+		public void remove_Status(_IEvvotraZIPCtrlEvents_StatusEventHandler handler)
+		{
+			lock (this)
+			{
+				int count = this.m_aEventSinkHelpers.Count;
+				for (int i = 0; i < count; i++)
+				{
+					_IEvvotraZIPCtrlEvents_SinkHelper iEvvotraZIPCtrlEvents_SinkHelper = (_IEvvotraZIPCtrlEvents_SinkHelper)this.m_aEventSinkHelpers[i];
+					if (iEvvotraZIPCtrlEvents_SinkHelper.m_StatusDelegate != null && iEvvotraZIPCtrlEvents_SinkHelper.m_StatusDelegate.Equals(handler))
+					{
+						this.m_aEventSinkHelpers.RemoveAt(i);
+						this.m_ConnectionPoint.Unadvise(iEvvotraZIPCtrlEvents_SinkHelper.m_dwCookie);
+						if (count == 1)
+						{
+							this.m_ConnectionPoint = null;
+							this.m_aEventSinkHelpers = null;
+						}
+						break;
+					}
+				}
+			}
+		}
+
+		/// <summary>
+		/// The container must implement UCOMIConnectionPointContainer, or the cast throws
+		/// InvalidCastException. No connection is made until a handler is added.
+		/// </summary>
+		public _IEvvotraZIPCtrlEvents_EventProvider(object container)
+		{
+			this.m_ConnectionPointContainer = (System.Runtime.InteropServices.UCOMIConnectionPointContainer)container;
+		}
+
+		/// <summary>
+		/// Releases resources through Finalize, then suppresses the finalizer so that cleanup does
+		/// not run a second time.
+		/// </summary>
+		public void Dispose()
+		{
+			this.Finalize();
+			GC.SuppressFinalize(this);
+		}
+	}
+
+	/// <summary>
+	/// Runtime-created wrapper for the COM component. The class GUID, dispatch IDs and marshaling
+	/// must match the component's type library exactly. ComSourceInterfaces names the event
+	/// interface as a list ended by a double null, which links the class's events to the event
+	/// provider.
+	/// </summary>
+	[ComImport, Guid("22208CAE-22D3-11D5-94D9-98D9EAC84C70"), TypeLibType(2), ComSourceInterfaces("EvvoDor._IEvvotraZIPCtrlEvents\0\0"), ClassInterface(ClassInterfaceType.None)]
+	public class EvvotraZIPCtrlClass : IEvvotraZIPCtrl, EvvotraZIPCtrl, _IEvvotraZIPCtrlEvents_Event
+	{
+		/// <summary>
+		/// The bodies are supplied by the runtime through COM, so the signatures here must match
+		/// the component's own signatures.
+		/// </summary>
+		[MethodImpl(MethodImplOptions.InternalCall)]
+		[DispId(6)]
+		public extern virtual void Close();
+
+		[MethodImpl(MethodImplOptions.InternalCall)]
+		[DispId(9)]
+		public extern virtual void TestFile(int index);
+
+		/// <summary>
+		/// The SpecialName get_ methods are indexed property getters that the component exposes.
+		/// They take the entry position as rec.
+		/// </summary>
+		[MethodImpl(MethodImplOptions.InternalCall)]
+		[DispId(10), SpecialName]
+		public extern virtual int get_FileAttribute(int rec);
+
+		[MethodImpl(MethodImplOptions.InternalCall)]
+		[DispId(11)]
+		public extern virtual void ExtractToMemory(int index);
+
+		[MethodImpl(MethodImplOptions.InternalCall)]
+		[DispId(13), SpecialName]
+		public extern virtual int get_FileSize(int rec);
+
+		[MethodImpl(MethodImplOptions.InternalCall)]
+		[DispId(14), SpecialName]
+		public extern virtual int get_FileSizeZ(int rec);
+
+		[MethodImpl(MethodImplOptions.InternalCall)]
+		[DispId(15), SpecialName]
+		public extern virtual DateTime get_FileDate(int rec);
+
+		[MethodImpl(MethodImplOptions.InternalCall)]
+		[DispId(16)]
+		public extern virtual void OpenZip([MarshalAs(UnmanagedType.BStr)] string Filename);
+
+		[MethodImpl(MethodImplOptions.InternalCall)]
+		[DispId(17)]
+		public extern virtual void CreateZip([MarshalAs(UnmanagedType.BStr)] string Filename, [MarshalAs(UnmanagedType.BStr)] string Comment);
+
+		[MethodImpl(MethodImplOptions.InternalCall)]
+		[DispId(18)]
+		public extern virtual void AddFile([MarshalAs(UnmanagedType.BStr)] string Filename, [MarshalAs(UnmanagedType.BStr)] string Comment);
+
+		[MethodImpl(MethodImplOptions.InternalCall)]
+		[DispId(19)]
+		public extern virtual void RemoveFile([MarshalAs(UnmanagedType.BStr)] string Filename);
+
+		[MethodImpl(MethodImplOptions.InternalCall)]
+		[DispId(20), SpecialName]
+		[return: MarshalAs(UnmanagedType.BStr)]
+		public extern virtual string get_FileComment(int rec);
+
+		[MethodImpl(MethodImplOptions.InternalCall)]
+		[DispId(21), SpecialName]
+		public extern virtual int get_IsCrypted(int rec);
+
+		[MethodImpl(MethodImplOptions.InternalCall)]
+		[DispId(22)]
+		public extern virtual void MakeSFX([MarshalAs(UnmanagedType.BStr)] string exename, [MarshalAs(UnmanagedType.BStr)] string zipname);
+
+		[MethodImpl(MethodImplOptions.InternalCall)]
+		[DispId(23)]
+		public extern virtual void ExtractFile([MarshalAs(UnmanagedType.BStr)] string Filename);
+
+		/// <summary>
+		/// The comment is passed by reference, so the string may come back changed after the call.
+		/// </summary>
+		[MethodImpl(MethodImplOptions.InternalCall)]
+		[DispId(24)]
+		public extern virtual void AddFileFromMemory([MarshalAs(UnmanagedType.BStr)] string Filename, int FileSize, DateTime FileDate, int FileAttrib, [MarshalAs(UnmanagedType.BStr)] ref string FileComment);
+
+		[MethodImpl(MethodImplOptions.InternalCall)]
+		[DispId(29)]
+		public extern virtual void SetFileComment(int rec, [MarshalAs(UnmanagedType.BStr)] string CommentText);
+
+		[MethodImpl(MethodImplOptions.InternalCall)]
+		[DispId(30)]
+		public extern virtual void SetGlobalComment([MarshalAs(UnmanagedType.BStr)] string CommentText);
+	}
+
+	/// <summary>
+	/// The class and this interface carry the same dispatch IDs, so calls give the same result
+	/// through either one. This interface has no InterfaceType attribute, so it is treated as dual
+	/// and its member order fixes the vtable slots. Reordering or inserting members would send
+	/// calls to the wrong slots.
+	/// </summary>
+	[ComImport, Guid("22208CAD-22D3-11D5-94D9-98D9EAC84C70"), TypeLibType(4160)]
+	public interface IEvvotraZIPCtrl
+	{
+		[MethodImpl(MethodImplOptions.InternalCall)]
+		[DispId(6)]
+		void Close();
+
+		[MethodImpl(MethodImplOptions.InternalCall)]
+		[DispId(9)]
+		void TestFile(int index);
+
+		[MethodImpl(MethodImplOptions.InternalCall)]
+		[DispId(10), SpecialName]
+		int get_FileAttribute(int rec);
+
+		[MethodImpl(MethodImplOptions.InternalCall)]
+		[DispId(11)]
+		void ExtractToMemory(int index);
+
+		[MethodImpl(MethodImplOptions.InternalCall)]
+		[DispId(13), SpecialName]
+		int get_FileSize(int rec);
+
+		[MethodImpl(MethodImplOptions.InternalCall)]
+		[DispId(14), SpecialName]
+		int get_FileSizeZ(int rec);
+
+		[MethodImpl(MethodImplOptions.InternalCall)]
+		[DispId(15), SpecialName]
+		DateTime get_FileDate(int rec);
+
+		[MethodImpl(MethodImplOptions.InternalCall)]
+		[DispId(16)]
+		void OpenZip([MarshalAs(UnmanagedType.BStr)] string Filename);
+
+		[MethodImpl(MethodImplOptions.InternalCall)]
+		[DispId(17)]
+		void CreateZip([MarshalAs(UnmanagedType.BStr)] string Filename, [MarshalAs(UnmanagedType.BStr)] string Comment);
+
+		[MethodImpl(MethodImplOptions.InternalCall)]
+		[DispId(18)]
+		void AddFile([MarshalAs(UnmanagedType.BStr)] string Filename, [MarshalAs(UnmanagedType.BStr)] string Comment);
+
+		[MethodImpl(MethodImplOptions.InternalCall)]
+		[DispId(19)]
+		void RemoveFile([MarshalAs(UnmanagedType.BStr)] string Filename);
+
+		[MethodImpl(MethodImplOptions.InternalCall)]
+		[DispId(20), SpecialName]
+		[return: MarshalAs(UnmanagedType.BStr)]
+		string get_FileComment(int rec);
+
+		[MethodImpl(MethodImplOptions.InternalCall)]
+		[DispId(21), SpecialName]
+		int get_IsCrypted(int rec);
+
+		[MethodImpl(MethodImplOptions.InternalCall)]
+		[DispId(22)]
+		void MakeSFX([MarshalAs(UnmanagedType.BStr)] string exename, [MarshalAs(UnmanagedType.BStr)] string zipname);
+
+		[MethodImpl(MethodImplOptions.InternalCall)]
+		[DispId(23)]
+		void ExtractFile([MarshalAs(UnmanagedType.BStr)] string Filename);
+
+		[MethodImpl(MethodImplOptions.InternalCall)]
+		[DispId(24)]
+		void AddFileFromMemory([MarshalAs(UnmanagedType.BStr)] string Filename, int FileSize, DateTime FileDate, int FileAttrib, [MarshalAs(UnmanagedType.BStr)] ref string FileComment);
+
+		[MethodImpl(MethodImplOptions.InternalCall)]
+		[DispId(29)]
+		void SetFileComment(int rec, [MarshalAs(UnmanagedType.BStr)] string CommentText);
+
+		[MethodImpl(MethodImplOptions.InternalCall)]
+		[DispId(30)]
+		void SetGlobalComment([MarshalAs(UnmanagedType.BStr)] string CommentText);
+	}
+}

@@ -1,0 +1,58 @@
+Module moduleMain
+
+    Public Declare Function SystemParametersInfo Lib "user32" Alias "SystemParametersInfoA" (ByVal uAction As Long, ByVal uParam As Long, ByVal lpvParam As Object, ByVal fuWinIni As Long) As IntPtr
+
+    Public Declare Function ShowCursor Lib "user32" Alias "ShowCursor" (ByVal bShow As Long) As IntPtr
+    Private Declare Function FindWindow Lib "user32" Alias "FindWindowA" (ByVal lpClassName As String, ByVal lpWindowName As String) As IntPtr
+
+    Private Const SPI_SCREENSAVERRUNNING = 97
+    Private Const SPI_GETSCREENSAVERRUNNING = 114
+
+    <STAThread()> _
+    Public Sub Main()
+
+        Dim h As IntPtr
+        Dim i As Integer
+        Dim frmScreenSaver As FormScreenSaver
+        Dim frmConfig As FormConfig
+        Dim frmPassword As FormConfig
+
+        Dim mode As String    '/s = full screen (-s)       (default)
+        '/c = configuration  (-c)
+        '/p = preview         (-p)
+        Dim WindowName As String
+
+        WindowName = "MapTracker Screen Saver"
+
+        'Check is the screen saver is already running
+        h = FindWindow(Nothing, WindowName)
+        i = h.ToInt32
+        If i <> 0 Then Exit Sub
+
+        'Tells windows we're running (changes a systemwide flag)
+        h = SystemParametersInfo(SPI_SCREENSAVERRUNNING, True, h, 0)
+
+        'Get the specified mode
+        mode = LCase(Left(Trim(Command()), 2))
+
+        ' Preview and /a do nothing and the program ends; unknown or missing arguments open
+        ' configuration.
+        If mode = "/s" Or mode = "-s" Or mode = "s" Then
+            'Display full screen
+            frmScreenSaver = New FormScreenSaver 'Create a new instance of our form
+            frmScreenSaver.ShowDialog()
+        ElseIf mode = "/c" Or mode = "-c" Or mode = "c" Then
+            'Display configuration
+            frmConfig = New FormConfig 'Create a new instance of our form
+            frmConfig.ShowDialog()
+        ElseIf mode = "/p" Or mode = "-p" Or mode = "p" Or mode = "/a" Or mode = "-a" Or mode = "a" Then
+        Else
+            'Passed parameters are incorrect or not present,
+            'display the configuration
+            frmPassword = New FormConfig 'Create a new instance of our form
+            frmPassword.ShowDialog()
+        End If
+
+    End Sub
+
+End Module
