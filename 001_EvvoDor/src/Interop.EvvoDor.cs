@@ -60,6 +60,35 @@ namespace EvvoDor
   }
 
   /// <summary>
+  /// Managed event interface of _IEvvotraZIPCtrlEvents: one event per method. The runtime routes
+  /// subscriptions through the event provider, which advises a sink on the component's connection
+  /// point for each handler.
+  /// </summary>
+  [ComEventInterface(typeof(_IEvvotraZIPCtrlEvents), typeof(_IEvvotraZIPCtrlEvents_EventProvider))]
+  [TypeLibType(TypeLibTypeFlags.FHidden)]
+  [ComVisible(false)]
+  public interface _IEvvotraZIPCtrlEvents_Event
+  {
+    event _IEvvotraZIPCtrlEvents_StatusEventHandler Status;
+    event _IEvvotraZIPCtrlEvents_DataInEventHandler DataIn;
+    event _IEvvotraZIPCtrlEvents_OverallStatusEventHandler OverallStatus;
+    event _IEvvotraZIPCtrlEvents_ZipPreprocessFileEventHandler ZipPreprocessFile;
+    event _IEvvotraZIPCtrlEvents_UnzipPreprocessFileEventHandler UnzipPreprocessFile;
+    event _IEvvotraZIPCtrlEvents_GetDataEventHandler GetData;
+    event _IEvvotraZIPCtrlEvents_ChangeDiskEventHandler ChangeDisk;
+  }
+
+  /// <summary>
+  /// Coclass interface that callers create the component through.
+  /// </summary>
+  [ComImport()]
+  [Guid("22208CAD-22D3-11D5-94D9-98D9EAC84C70")]
+  [CoClass(typeof(EvvotraZIPCtrlClass))]
+  public interface EvvotraZIPCtrl : IEvvotraZIPCtrl, _IEvvotraZIPCtrlEvents_Event
+  {
+  }
+
+  /// <summary>
   /// Delegates are hidden from COM because they exist only for managed subscribers; their
   /// signatures must mirror the interface methods exactly, including ref parameters.
   /// </summary>

@@ -563,6 +563,24 @@ namespace EvvoDor
 		[MethodImpl(MethodImplOptions.InternalCall)]
 		[DispId(30)]
 		public extern virtual void SetGlobalComment([MarshalAs(UnmanagedType.BStr)] string CommentText);
+
+		/// <summary>
+		/// The events come from the component's connection point; the runtime supplies their
+		/// accessors, as it does for the methods.
+		/// </summary>
+		public extern virtual event _IEvvotraZIPCtrlEvents_StatusEventHandler Status;
+
+		public extern virtual event _IEvvotraZIPCtrlEvents_DataInEventHandler DataIn;
+
+		public extern virtual event _IEvvotraZIPCtrlEvents_OverallStatusEventHandler OverallStatus;
+
+		public extern virtual event _IEvvotraZIPCtrlEvents_ZipPreprocessFileEventHandler ZipPreprocessFile;
+
+		public extern virtual event _IEvvotraZIPCtrlEvents_UnzipPreprocessFileEventHandler UnzipPreprocessFile;
+
+		public extern virtual event _IEvvotraZIPCtrlEvents_GetDataEventHandler GetData;
+
+		public extern virtual event _IEvvotraZIPCtrlEvents_ChangeDiskEventHandler ChangeDisk;
 	}
 
 	/// <summary>

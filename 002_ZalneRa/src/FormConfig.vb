@@ -86,16 +86,16 @@ L0:
     End Sub
 
     Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
-        'Force destination directory to a backslash ending
-        Destination.Text = Replace(Destination.Text, "/", "\")
+        'Force destination directory to a directory separator ending (a backslash on Windows)
+        Destination.Text = Replace(Destination.Text, "/", IO.Path.DirectorySeparatorChar)
         Servername.Text = Replace(Servername.Text, "\", "/")
 
         If Strings.Right(Destination.Text, 1) = "/" Then
             Destination.Text = Strings.Left(Destination.Text, Len(Destination.Text) - 1)
         End If
-        ' This guarantees a trailing backslash. An empty destination is saved as "\".
-        If Strings.Right(Destination.Text, 1) <> "\" Then
-            Destination.Text = Destination.Text & "\"
+        ' This guarantees a trailing separator. An empty destination is saved as the separator alone.
+        If Strings.Right(Destination.Text, 1) <> IO.Path.DirectorySeparatorChar Then
+            Destination.Text = Destination.Text & IO.Path.DirectorySeparatorChar
         End If
 
         ' Everything is saved before the folder check, so the values are stored even when the

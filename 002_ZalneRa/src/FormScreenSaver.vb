@@ -15,7 +15,7 @@ Public Class FormScreenSaver
     Public Const SPI_GETSCREENSAVERRUNNING As Int32 = 114
 
 
-    Public Declare Function SystemParametersInfo Lib "user32" Alias "SystemParametersInfoA" (ByVal uAction As Int64, ByVal uParam As Int64, ByVal lpvParam As Object, ByVal fuWinIni As Int64) As Int64
+    Public Declare Function SystemParametersInfo Lib "user32" Alias "SystemParametersInfoA" (ByVal uAction As Int64, ByVal uParam As Int64, ByVal lpvParam As Int64, ByVal fuWinIni As Int64) As Int64
     Public Declare Function ShowCursor Lib "user32" (ByVal bShow As Int64) As Int64
 
 
@@ -841,8 +841,8 @@ L0:
         tUnzip = Xml.StandardizeTF(tUnzip)
         tExecute = Xml.StandardizeTF(tExecute)
 
-        'Confirm that Dest ends with "\"
-        If Strings.Right(Destination.Text, 1) <> "\" Then Destination.Text = Destination.Text & "\"
+        'Confirm that Dest ends with the directory separator ("\" on Windows)
+        If Strings.Right(Destination.Text, 1) <> Path.DirectorySeparatorChar Then Destination.Text = Destination.Text & Path.DirectorySeparatorChar
 
         Dim File As String
         File = Destination.Text & Equation
@@ -1051,6 +1051,37 @@ L0:
             GoIdle("No New Files")
             Exit Sub
         End If
+    End Sub
+
+    'Keeps up to NumDownloads agents busy, one per status line, until every selected file is done
+    Private Sub StatusTimer_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles StatusTimer.Tick
+        Dim StatusLines() As Label = {Status0, Status1, Status2, Status3, Status4}
+        Dim Busy As Boolean = False
+        Dim i As Int32
+
+        'A denied download starts no agent
+        If DenyDownload = True Then
+            StatusTimer.Enabled = False
+            Exit Sub
+        End If
+
+        For i = 0 To Math.Min(NumDownloads, StatusLines.Length) - 1
+            'A free agent takes the next selected file and downloads it on its own thread
+            If Agents(i).Status = "Idle" Or Agents(i).Status = "Complete" Or Agents(i).Status = "Error" Then
+                Agents(i).PrepareDownload(Me, i, Destination.Text, DLManager)
+                If Agents(i).Status = "Initiated" Then
+                    AgentStarts(i) = New Threading.ThreadStart(AddressOf Agents(i).StartDownload)
+                    AgentThreads(i) = New Threading.Thread(AgentStarts(i))
+                    AgentThreads(i).Start()
+                End If
+            End If
+
+            StatusLines(i).Text = StatusInformation(i)
+            StatusLines(i).ForeColor = DownloadColor(Agents(i).Percent)
+            If Agents(i).Status <> "Finished" Then Busy = True
+        Next i
+
+        If Busy = False Then EndDownload()
     End Sub
 
     Private Function StatusInformation(ByVal AgentIndex As Integer) As String
