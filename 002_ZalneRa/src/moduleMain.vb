@@ -24,6 +24,10 @@ Module moduleMain
 
         WindowName = "MapTracker Screen Saver"
 
+        'The forms make blocking web requests; under Mono these never return on a thread that holds
+        'the Windows Forms synchronization context, so the forms do without it
+        WindowsFormsSynchronizationContext.AutoInstall = False
+
         'Check is the screen saver is already running
         h = FindWindow(Nothing, WindowName)
         i = h.ToInt32

@@ -4,7 +4,7 @@ Imports Xunit
 Public Class ConfigTests
 
     Public Sub New()
-        ClearSettings()
+        BeginTest()
     End Sub
 
     <Fact>

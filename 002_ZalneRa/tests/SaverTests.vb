@@ -4,7 +4,7 @@ Imports Xunit
 Public Class SaverTests
 
     Public Sub New()
-        ClearSettings()
+        BeginTest()
     End Sub
 
     <Fact>

@@ -13,13 +13,15 @@ Public Module TestSupport
     Private Function CreateWorkspace() As String
         Dim Folder As String = Path.Combine(Path.GetTempPath(), "zalnera-tests-" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(Path.Combine(Folder, "c:"))
-        Directory.SetCurrentDirectory(Folder)
+        ' As Main does before it opens a form.
+        WindowsFormsSynchronizationContext.AutoInstall = False
         Return Folder
     End Function
 
     Public ReadOnly Property LogText As String
         Get
-            Return File.ReadAllText(Path.Combine(Workspace, "c:", "mtss.log"))
+            Dim Log As String = Path.Combine(Workspace, "c:", "mtss.log")
+            Return If(File.Exists(Log), File.ReadAllText(Log), "")
         End Get
     End Property
 
@@ -29,7 +31,9 @@ Public Module TestSupport
         Return Folder
     End Function
 
-    Public Sub ClearSettings()
+    ' Every test starts in the workspace, with no saved settings.
+    Public Sub BeginTest()
+        Directory.SetCurrentDirectory(Workspace)
         Try
             DeleteSetting("ZalneRa")
         Catch Missing As ArgumentException
