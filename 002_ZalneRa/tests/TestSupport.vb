@@ -13,8 +13,6 @@ Public Module TestSupport
     Private Function CreateWorkspace() As String
         Dim Folder As String = Path.Combine(Path.GetTempPath(), "zalnera-tests-" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(Path.Combine(Folder, "c:"))
-        ' As Main does before it opens a form.
-        WindowsFormsSynchronizationContext.AutoInstall = False
         Return Folder
     End Function
 
@@ -31,9 +29,11 @@ Public Module TestSupport
         Return Folder
     End Function
 
-    ' Every test starts in the workspace, with no saved settings.
+    ' Every test starts in the workspace, with no saved settings, and opens its forms as Main does:
+    ' without the Windows Forms synchronization context.
     Public Sub BeginTest()
         Directory.SetCurrentDirectory(Workspace)
+        WindowsFormsSynchronizationContext.AutoInstall = False
         Try
             DeleteSetting("ZalneRa")
         Catch Missing As ArgumentException
