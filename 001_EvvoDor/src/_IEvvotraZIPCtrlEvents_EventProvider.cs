@@ -47,10 +47,18 @@ namespace EvvoDor
 		}
 
 		/// <summary>
+		/// A provider that was never disposed releases its connections when it is collected.
+		/// </summary>
+		~_IEvvotraZIPCtrlEvents_EventProvider()
+		{
+			this.UnadviseAll();
+		}
+
+		/// <summary>
 		/// Unadvises every sink still connected, with its cookie, and drops the connection point,
 		/// so the component delivers no more events through this provider.
 		/// </summary>
-		private void Finalize()
+		private void UnadviseAll()
 		{
 			lock (this)
 			{

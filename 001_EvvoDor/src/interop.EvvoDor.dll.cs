@@ -185,8 +185,9 @@ namespace EvvoDor
 			lock (this)
 			{
 				// The count is taken before RemoveAt. A value of 1 therefore means the list has
-				// just become empty.
-				int count = this.m_aEventSinkHelpers.Count;
+				// just become empty. With no list (before the first add or after the last remove)
+				// it is 0 and nothing is removed.
+				int count = this.m_aEventSinkHelpers == null ? 0 : this.m_aEventSinkHelpers.Count;
 				for (int i = 0; i < count; i++)
 				{
 					_IEvvotraZIPCtrlEvents_SinkHelper iEvvotraZIPCtrlEvents_SinkHelper = (_IEvvotraZIPCtrlEvents_SinkHelper)this.m_aEventSinkHelpers[i];
@@ -232,7 +233,7 @@ namespace EvvoDor
 		{
 			lock (this)
 			{
-				int count = this.m_aEventSinkHelpers.Count;
+				int count = this.m_aEventSinkHelpers == null ? 0 : this.m_aEventSinkHelpers.Count;
 				for (int i = 0; i < count; i++)
 				{
 					_IEvvotraZIPCtrlEvents_SinkHelper iEvvotraZIPCtrlEvents_SinkHelper = (_IEvvotraZIPCtrlEvents_SinkHelper)this.m_aEventSinkHelpers[i];
@@ -272,7 +273,7 @@ namespace EvvoDor
 		{
 			lock (this)
 			{
-				int count = this.m_aEventSinkHelpers.Count;
+				int count = this.m_aEventSinkHelpers == null ? 0 : this.m_aEventSinkHelpers.Count;
 				for (int i = 0; i < count; i++)
 				{
 					_IEvvotraZIPCtrlEvents_SinkHelper iEvvotraZIPCtrlEvents_SinkHelper = (_IEvvotraZIPCtrlEvents_SinkHelper)this.m_aEventSinkHelpers[i];
@@ -312,7 +313,7 @@ namespace EvvoDor
 		{
 			lock (this)
 			{
-				int count = this.m_aEventSinkHelpers.Count;
+				int count = this.m_aEventSinkHelpers == null ? 0 : this.m_aEventSinkHelpers.Count;
 				for (int i = 0; i < count; i++)
 				{
 					_IEvvotraZIPCtrlEvents_SinkHelper iEvvotraZIPCtrlEvents_SinkHelper = (_IEvvotraZIPCtrlEvents_SinkHelper)this.m_aEventSinkHelpers[i];
@@ -352,7 +353,7 @@ namespace EvvoDor
 		{
 			lock (this)
 			{
-				int count = this.m_aEventSinkHelpers.Count;
+				int count = this.m_aEventSinkHelpers == null ? 0 : this.m_aEventSinkHelpers.Count;
 				for (int i = 0; i < count; i++)
 				{
 					_IEvvotraZIPCtrlEvents_SinkHelper iEvvotraZIPCtrlEvents_SinkHelper = (_IEvvotraZIPCtrlEvents_SinkHelper)this.m_aEventSinkHelpers[i];
@@ -392,7 +393,7 @@ namespace EvvoDor
 		{
 			lock (this)
 			{
-				int count = this.m_aEventSinkHelpers.Count;
+				int count = this.m_aEventSinkHelpers == null ? 0 : this.m_aEventSinkHelpers.Count;
 				for (int i = 0; i < count; i++)
 				{
 					_IEvvotraZIPCtrlEvents_SinkHelper iEvvotraZIPCtrlEvents_SinkHelper = (_IEvvotraZIPCtrlEvents_SinkHelper)this.m_aEventSinkHelpers[i];
@@ -432,7 +433,7 @@ namespace EvvoDor
 		{
 			lock (this)
 			{
-				int count = this.m_aEventSinkHelpers.Count;
+				int count = this.m_aEventSinkHelpers == null ? 0 : this.m_aEventSinkHelpers.Count;
 				for (int i = 0; i < count; i++)
 				{
 					_IEvvotraZIPCtrlEvents_SinkHelper iEvvotraZIPCtrlEvents_SinkHelper = (_IEvvotraZIPCtrlEvents_SinkHelper)this.m_aEventSinkHelpers[i];
@@ -461,12 +462,12 @@ namespace EvvoDor
 		}
 
 		/// <summary>
-		/// Releases resources through Finalize, then suppresses the finalizer so that cleanup does
-		/// not run a second time.
+		/// Releases resources as the finalizer does, then suppresses the finalizer so that cleanup
+		/// does not run a second time.
 		/// </summary>
 		public void Dispose()
 		{
-			this.Finalize();
+			this.UnadviseAll();
 			GC.SuppressFinalize(this);
 		}
 	}

@@ -1,4 +1,5 @@
 using System;
+using System.Runtime.CompilerServices;
 using System.Runtime.InteropServices;
 using EvvoDor;
 using EvvoDorStubs;
@@ -106,7 +107,10 @@ public class EventProviderTests
 	{
 		int calls = 0;
 		_IEvvotraZIPCtrlEvents_StatusEventHandler handler = delegate (string Filename, int Progress, ref int Cancel) { calls++; };
+		// Removing before any add, or after the last removal, does nothing.
+		events.Status -= handler;
 		events.Status += handler;
+		events.Status -= handler;
 		events.Status -= handler;
 		Assert.Empty(component.Cookies);
 		FireStatus("a", 1);
@@ -129,5 +133,23 @@ public class EventProviderTests
 		Assert.Empty(component.Cookies);
 		FireStatus("a", 1);
 		Assert.Equal(0, calls);
+	}
+
+	[Fact]
+	public void AProviderThatIsCollectedUnadvisesItsSinks()
+	{
+		SubscribeThroughAnotherProvider();
+		GC.Collect();
+		GC.WaitForPendingFinalizers();
+
+		Assert.Empty(component.Cookies);
+	}
+
+	[MethodImpl(MethodImplOptions.NoInlining)]
+	private void SubscribeThroughAnotherProvider()
+	{
+		_IEvvotraZIPCtrlEvents_Event provider = (_IEvvotraZIPCtrlEvents_Event)Activator.CreateInstance(events.GetType(), component);
+		provider.Status += delegate (string Filename, int Progress, ref int Cancel) { };
+		Assert.Single(component.Cookies);
 	}
 }
