@@ -49,14 +49,14 @@ intptr_t FindWindowA(const char *lpClassName, const char *lpWindowName)
 }
 
 /* Plain stand-ins: no system flag to set, no cursor to hide; both report success. */
-int64_t SystemParametersInfoA(int64_t uAction, int64_t uParam, int64_t lpvParam, int64_t fuWinIni)
+int SystemParametersInfoA(unsigned int uiAction, unsigned int uiParam, void *pvParam, unsigned int fWinIni)
 {
 	return 1;
 }
 
-int64_t ShowCursor(int64_t bShow)
+int ShowCursor(int bShow)
 {
-	static int64_t counter = 0;
+	static int counter = 0;
 	counter += bShow ? 1 : -1;
 	return counter;
 }

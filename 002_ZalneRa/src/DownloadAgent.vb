@@ -200,6 +200,12 @@ Partial Public Class DownloadAgent
 
 DownloadError:
 		MsgBox("There was an error: " & Err.Description, MsgBoxStyle.Critical, Err.Number)
+		'The response and the temp file are let go before the agent takes another file, even where
+		'closing them fails too
+		On Error GoTo -1
+		On Error Resume Next
+		If DLResponse IsNot Nothing Then DLResponse.Close()
+		If StreamToSaveTo IsNot Nothing Then StreamToSaveTo.Close()
 		Status = "Error"
 		Bandwidth = 0
 		Exit Sub

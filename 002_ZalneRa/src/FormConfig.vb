@@ -70,6 +70,12 @@ Public Class FormConfig
             NonMatching.Checked = True
         End If
 
+        ' On a first run the hour conversion above has already jumped to L0, so these keep the
+        ' designer's defaults until a first save.
+        AutoExecute.Checked = LoadVarB("AutoExecute")
+        AutoUnzip.Checked = LoadVarB("AutoUnzip")
+        NumDownloads.Text = LoadVar("NumDownloads")
+
         Exit Sub
 L0:
         'If there's some kind of error, set defaults

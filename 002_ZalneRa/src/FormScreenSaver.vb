@@ -15,8 +15,8 @@ Public Class FormScreenSaver
     Public Const SPI_GETSCREENSAVERRUNNING As Int32 = 114
 
 
-    Public Declare Function SystemParametersInfo Lib "user32" Alias "SystemParametersInfoA" (ByVal uAction As Int64, ByVal uParam As Int64, ByVal lpvParam As Int64, ByVal fuWinIni As Int64) As Int64
-    Public Declare Function ShowCursor Lib "user32" (ByVal bShow As Int64) As Int64
+    Public Declare Function SystemParametersInfo Lib "user32" Alias "SystemParametersInfoA" (ByVal uAction As Int32, ByVal uParam As Int32, ByVal lpvParam As IntPtr, ByVal fuWinIni As Int32) As Int32
+    Public Declare Function ShowCursor Lib "user32" (ByVal bShow As Int32) As Int32
 
 
     Public Sub New()
@@ -102,10 +102,15 @@ Public Class FormScreenSaver
         sw.Close()
     End Sub
 
+    'Where the log cannot be written, the saver runs on without it
     Private Sub Log(ByVal Message As String)
-        Dim sw As New StreamWriter(File.Open("c:\mtss.log", FileMode.Append))
-        sw.Write(Message & vbNewLine)
-        sw.Close()
+        Try
+            Using sw As New StreamWriter(File.Open("c:\mtss.log", FileMode.Append))
+                sw.Write(Message & vbNewLine)
+            End Using
+        Catch Unwritable As IOException
+        Catch Denied As UnauthorizedAccessException
+        End Try
     End Sub
 
     'Idle to inactivity and stop timer
@@ -134,8 +139,10 @@ Public Class FormScreenSaver
         Dim response As WebResponse = request.GetResponse
 
         Dim reader As StreamReader = New StreamReader(response.GetResponseStream)
+        Dim Listing As String = reader.ReadToEnd
+        response.Close()
 
-        Return Xml.PrepareBuffer(reader.ReadToEnd)
+        Return Xml.PrepareBuffer(Listing)
 
 L0:
         Return ""
@@ -171,6 +178,9 @@ L0:
         Exit Sub
 
 L0:
+        SyncLock ZipEngine
+            ZipEngine.Close()
+        End SyncLock
         MsgBox("Error Unzipping File")
     End Sub
 
@@ -220,8 +230,9 @@ L0:
 
             GetNextFile.Rename = GetData(ColRename)
 
-            GetNextFile.Unzip = CBool(GetData(ColUnzip))
-            GetNextFile.Execute = CBool(GetData(ColExecute))
+            'A flagged file is unzipped or run only where the user's settings allow it
+            GetNextFile.Unzip = CBool(GetData(ColUnzip)) And LoadVarB("AutoUnzip")
+            GetNextFile.Execute = CBool(GetData(ColExecute)) And LoadVarB("AutoExecute")
 
             GetNextFile.Subfiles = GetData(ColSubfiles)
 
@@ -242,6 +253,9 @@ L0:
         Dim sResponse As WebResponse = sRequest.GetResponse()
 
         Dim ServerLogo As New Bitmap(sResponse.GetResponseStream) 'then load it!
+        BackgroundImage = New Bitmap(ServerLogo) 'a copy, which outlives the response
+        ServerLogo.Dispose()
+        sResponse.Close()
 
         Exit Sub
 
@@ -400,11 +414,11 @@ L0:
         Host.Text = LoadVar("Host")
         Destination.Text = LoadVar("Destination")
         Missing = LoadVarB("Missing")
-        NumDownloads = CInt(LoadVar("NumDownloads"))
+        NumDownloads = CInt(Val(LoadVar("NumDownloads")))
         Anytime = LoadVarB("Anytime")
-        LimitStart = CInt(LoadVar("LimitStart"))
-        LimitEnd = CInt(LoadVar("LimitEnd"))
-        WaitOff = CBool(LoadVar("WaitOff"))
+        LimitStart = CInt(Val(LoadVar("LimitStart")))
+        LimitEnd = CInt(Val(LoadVar("LimitEnd")))
+        WaitOff = LoadVarB("WaitOff")
 
         If ConfirmEmail(LoadVar("Email")) = False Then
             GoIdle("User Not Found")
@@ -479,7 +493,7 @@ L0:
 
             Do While tag <> ""
                 Log("Redirecting")
-                HostData = OpenURL("http://" & Host.Text & "/MapTracker/" & tag)
+                HostData = OpenURL("http://" & StandardizeHost(Host.Text) & "/MapTracker/" & tag)
                 tag = Xml.TagExtract("<REDIRECT>", HostData)
                 'Should find a <MAPTRACKER> entry.
             Loop
@@ -502,7 +516,9 @@ L0:
         Server = StandardizeHost(Xml.TagExtract("<FILESERVER>", ServerData))
 
         Do While Xml.TagFind("<LIST>", HostData)
-            ListAdd(Xml.TagExtract("<LIST>", HostData))
+            Dim List As String = Xml.TagExtract("<LIST>", HostData)
+            If List Is Nothing Then Exit Do 'a list without its closing tag ends the listing
+            ListAdd(List)
         Loop
 
         'Delete place holder
@@ -682,6 +698,12 @@ L0:
 
 L0:
         Log("Open Zip Host Error: " & Err.Description & " " & Err.Source)
+        'The response, the local copy and the archive are let go even where closing them fails too
+        On Error GoTo -1
+        On Error Resume Next
+        If Response IsNot Nothing Then Response.Close()
+        If SR IsNot Nothing Then SR.Close()
+        ZipEngine.Close()
 
         Return ""
 
@@ -751,7 +773,9 @@ L0:
         Hold = Lists.Text
 
         Do While Xml.TagFind("<FILE>", Hold)
-            FileAdd(Xml.TagExtract("<FILE>", Hold))
+            Dim Entry As String = Xml.TagExtract("<FILE>", Hold)
+            If Entry Is Nothing Then Exit Do 'a file without its closing tag ends the list
+            FileAdd(Entry)
         Loop
 
 

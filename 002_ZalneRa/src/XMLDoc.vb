@@ -3,7 +3,8 @@ Public Class XMLDoc
     ''' <summary>
     ''' Tag includes its opening bracket, e.g. "&lt;a&gt;", and is closed by "&lt;/a&gt;"; matching
     ''' ignores case. "x&lt;a&gt;hi&lt;/a&gt;y" returns "hi" and leaves Source as "xy". With no
-    ''' match or empty input, Nothing is returned and Source is unchanged.
+    ''' match (an opening tag without its closing tag is none) or empty input, Nothing is returned
+    ''' and Source is unchanged.
     ''' </summary>
     Function TagExtract(ByVal Tag As String, ByRef Source As String) As String
         Dim TagEnd As Integer
@@ -15,7 +16,7 @@ Public Class XMLDoc
         If Source <> "" And Tag <> "" Then
             HtmlTag = "</" & Mid(Tag, 2)
             t = InStr(1, Source, Tag, CompareMethod.Text)
-            If t <> 0 Then
+            If t <> 0 AndAlso InStr(t, Source, HtmlTag, CompareMethod.Text) <> 0 Then
                 t = t + Len(Tag)
                 TagEnd = InStr(t, Source, HtmlTag, CompareMethod.Text)
                 TextLen = TagEnd - t

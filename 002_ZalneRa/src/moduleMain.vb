@@ -1,8 +1,8 @@
 Module moduleMain
 
-    Public Declare Function SystemParametersInfo Lib "user32" Alias "SystemParametersInfoA" (ByVal uAction As Long, ByVal uParam As Long, ByVal lpvParam As IntPtr, ByVal fuWinIni As Long) As IntPtr
+    Public Declare Function SystemParametersInfo Lib "user32" Alias "SystemParametersInfoA" (ByVal uAction As Integer, ByVal uParam As Integer, ByVal lpvParam As IntPtr, ByVal fuWinIni As Integer) As IntPtr
 
-    Public Declare Function ShowCursor Lib "user32" Alias "ShowCursor" (ByVal bShow As Long) As IntPtr
+    Public Declare Function ShowCursor Lib "user32" Alias "ShowCursor" (ByVal bShow As Integer) As IntPtr
     Private Declare Function FindWindow Lib "user32" Alias "FindWindowA" (<System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.LPStr)> ByVal lpClassName As String, <System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.LPStr)> ByVal lpWindowName As String) As IntPtr
 
     Private Const SPI_SCREENSAVERRUNNING = 97
@@ -56,6 +56,9 @@ Module moduleMain
             frmPassword = New FormConfig 'Create a new instance of our form
             frmPassword.ShowDialog()
         End If
+
+        'Tells windows we're no longer running
+        h = SystemParametersInfo(SPI_SCREENSAVERRUNNING, False, IntPtr.Zero, 0)
 
     End Sub
 

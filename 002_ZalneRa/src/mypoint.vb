@@ -65,8 +65,8 @@ Public Class Mypoint
                 sx(c) = sx(c) * -1
             End If
 
-            'Rebound on center
-            If x(c) + sx(c) <= lx / 2 Then
+            'Rebound on center (only when heading for it, so a point seeded left of it moves across)
+            If x(c) + sx(c) <= lx / 2 And sx(c) < 0 Then
                 sx(c) = sx(c) * -1
             End If
 
@@ -128,9 +128,10 @@ Public Class Mypoint
         Move()
 
         For c = 0 To NumPoints
-            Dim BrushLine As New Pen(colors(c))
-            ' A one-pixel vertical line marks each point.
-            gs.DrawLine(BrushLine, x(c), y(c), x(c), y(c) - 1)
+            Using BrushLine As New Pen(colors(c))
+                ' A one-pixel vertical line marks each point.
+                gs.DrawLine(BrushLine, x(c), y(c), x(c), y(c) - 1)
+            End Using
         Next c
 
     End Sub

@@ -39,6 +39,8 @@ Public Class ConfigTests
             Assert.Equal({"127.0.0.1:8080", Destination & Path.DirectorySeparatorChar, "3 AM", "5 PM", "10"},
                          {Config.Servername.Text, Config.Destination.Text, Config.LimitStart.Text, Config.LimitEnd.Text, Config.WaitTime.Text})
             Assert.True(Config.SpecifiedTime.Checked And Config.WaitOn.Checked And Config.Missing.Checked)
+            Assert.Equal({False, True}, {Config.AutoExecute.Checked, Config.AutoUnzip.Checked})
+            Assert.Equal("3", Config.NumDownloads.Text)
         End Using
     End Sub
 
@@ -47,7 +49,8 @@ Public Class ConfigTests
         Using Config As New FormConfig
             Config.Show()
             Assert.True(Config.Anytime.Checked And Config.WaitOff.Checked And Config.NonMatching.Checked)
-            Assert.Equal({"12 AM", "11 PM"}, {Config.LimitStart.Text, Config.LimitEnd.Text})
+            Assert.Equal({"12 AM", "11 PM", "1"}, {Config.LimitStart.Text, Config.LimitEnd.Text, Config.NumDownloads.Text})
+            Assert.True(Config.AutoExecute.Checked And Config.AutoUnzip.Checked)
             Assert.False(Config.LimitStart.Enabled Or Config.WaitTime.Enabled)
         End Using
     End Sub

@@ -116,6 +116,19 @@ Public Class DownloadTests
     End Sub
 
     <Fact>
+    Public Sub AFileOrListWithoutItsClosingTagEndsItsPartOfTheListing()
+        Host.Add("/maptracker/index.mtf", Host.Listing(MapHost.List("Maps", MapHost.Entry("/maps/missing.txt", 4, Listed), "<FILE><FILENAME>/maps/cut.txt"), "<LIST><LISTNAME>Cut"))
+
+        Using Saver As FormScreenSaver = SaverPastTheDonorCheck()
+            Assert.True(Pump(Function() Saver.Status.Text = "Downloading"))
+            Saver.StatusTimer.Enabled = False
+
+            Assert.Equal({"Maps"}, Rows(Saver.Lists, 0))
+            Assert.Equal({"missing.txt|Missing"}, Rows(Saver.FileList, 0, 10))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub AHostWithoutAListingDownloadsNothing()
         Dim LogStart As Integer = LogText.Length
         Using Saver As FormScreenSaver = SaverPastTheDonorCheck()
@@ -148,6 +161,24 @@ Public Class DownloadTests
             Assert.Equal(2, Host.MostAtOnce)
             Assert.Equal({"Complete", "Complete", ""}, {Saver.Status0.Text, Saver.Status1.Text, Saver.Status2.Text})
             Assert.Equal(Color.FromArgb(5, 255, 0), Saver.Status0.ForeColor)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AnArchiveIsNeitherRunNorUnpackedWhenTheSettingsSayNo()
+        SaveSetting("ZalneRa", "Settings", "AutoUnzip", "False")
+        SaveSetting("ZalneRa", "Settings", "AutoExecute", "False")
+        Dim Pack As Byte() = MapHost.Zip("inner.txt", "map")
+        Host.Add("/maps/pack.zip", Pack)
+        Host.Add("/maptracker/index.mtf", Host.Listing(MapHost.List("Maps", MapHost.Entry("/maps/pack.zip", Pack.Length, Listed, "<UNZIP>True</UNZIP><EXECUTE>True</EXECUTE>"))))
+
+        Using Saver As FormScreenSaver = SaverPastTheDonorCheck()
+            Dim Shown As List(Of String) = DialogsDuring(Sub() Pump(Function() Saver.Status.Text = "Complete", 10))
+
+            Assert.Empty(Shown)
+            Assert.Equal("Complete", Saver.Status0.Text)
+            Assert.Equal(Pack, File.ReadAllBytes(Path.Combine(Destination, "pack.zip")))
+            Assert.False(File.Exists(Path.Combine(Destination, "inner.txt")))
         End Using
     End Sub
 

@@ -29,6 +29,16 @@ Public Class SaverTests
     End Sub
 
     <Fact>
+    Public Sub AFirstRunWhereTheLogCannotBeWrittenStillReachesTheDonorCheck()
+        ' No settings saved yet, and no folder "c:" here to hold the log.
+        Directory.SetCurrentDirectory(NewFolder())
+        Using Saver As New FormScreenSaver
+            Saver.Show()
+            Assert.True(Pump(Function() Saver.Status.Text = "User Not Found"))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub MoreThanTenClicksKeysOrMovesEndTheSaver()
         Dim Saver As New FormScreenSaver
         Saver.StartupTimer.Enabled = False
