@@ -4,11 +4,11 @@
 # no display, under Xvfb.
 set -euo pipefail
 cd "$(dirname "$0")"
-for project in 001_EvvoDor/src 001_EvvoDor/example 001_EvvoDor/tests 002_ZalneRa/src 002_ZalneRa/tests; do
+for project in EvvoDor/src EvvoDor/example EvvoDor/tests ZalneRa/src ZalneRa/tests; do
   dotnet build -nologo -v q "$project"
 done
 runner="${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
-mono "$runner" 001_EvvoDor/tests/bin/Debug/net48/Interop.EvvoDor.Tests.dll -noshadow
+mono "$runner" EvvoDor/tests/bin/Debug/net48/Interop.EvvoDor.Tests.dll -noshadow
 display=()
 [ -n "${DISPLAY:-}" ] || display=(xvfb-run -a)
-HOME="$(mktemp -d)" MONO_IOMAP=all "${display[@]}" mono "$runner" 002_ZalneRa/tests/bin/Debug/net48/ZalneRa.Tests.dll -noshadow
+HOME="$(mktemp -d)" MONO_IOMAP=all "${display[@]}" mono "$runner" ZalneRa/tests/bin/Debug/net48/ZalneRa.Tests.dll -noshadow
