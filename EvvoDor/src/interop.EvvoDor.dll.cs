@@ -124,27 +124,9 @@ namespace EvvoDor
 		private void Init()
 		{
 			System.Runtime.InteropServices.UCOMIConnectionPoint cP = null;
-			Guid guid = new Guid(new byte[]
-			{
-				175,
-				140,
-				32,
-				34,
-				211,
-				34,
-				213,
-				17,
-				148,
-				217,
-				152,
-				217,
-				234,
-				200,
-				76,
-				112
-			});
-			// The byte array is the interface ID of the outgoing event interface. The component
-			// hands back the connection point that fires those events.
+			// The interface ID of the outgoing event interface. The component hands back the
+			// connection point that fires those events.
+			Guid guid = typeof(_IEvvotraZIPCtrlEvents).GUID;
 			this.m_ConnectionPointContainer.FindConnectionPoint(ref guid, out cP);
 			this.m_ConnectionPoint = cP;
 			this.m_aEventSinkHelpers = new System.Collections.ArrayList();
@@ -478,7 +460,7 @@ namespace EvvoDor
 	/// interface as a list ended by a double null, which links the class's events to the event
 	/// provider.
 	/// </summary>
-	[ComImport, Guid("22208CAE-22D3-11D5-94D9-98D9EAC84C70"), TypeLibType(2), ComSourceInterfaces("EvvoDor._IEvvotraZIPCtrlEvents\0\0"), ClassInterface(ClassInterfaceType.None)]
+	[ComImport, Guid("22208CAE-22D3-11D5-94D9-98D9EAC84C70"), TypeLibType(TypeLibTypeFlags.FCanCreate), ComSourceInterfaces("EvvoDor._IEvvotraZIPCtrlEvents\0\0"), ClassInterface(ClassInterfaceType.None)]
 	public class EvvotraZIPCtrlClass : IEvvotraZIPCtrl, EvvotraZIPCtrl, _IEvvotraZIPCtrlEvents_Event
 	{
 		/// <summary>
@@ -590,7 +572,7 @@ namespace EvvoDor
 	/// and its member order fixes the vtable slots. Reordering or inserting members would send
 	/// calls to the wrong slots.
 	/// </summary>
-	[ComImport, Guid("22208CAD-22D3-11D5-94D9-98D9EAC84C70"), TypeLibType(4160)]
+	[ComImport, Guid("22208CAD-22D3-11D5-94D9-98D9EAC84C70"), TypeLibType(TypeLibTypeFlags.FDual | TypeLibTypeFlags.FDispatchable)]
 	public interface IEvvotraZIPCtrl
 	{
 		[MethodImpl(MethodImplOptions.InternalCall)]
