@@ -30,59 +30,59 @@ namespace EvvoDor
 		/// The ref arguments are passed straight through, so values the handler writes flow back to
 		/// the component. The other event methods below work the same way.
 		/// </summary>
-		public void ChangeDisk(string args0, int args1, int args2, ref int args3)
+		public void ChangeDisk(string Drive, int DiskNo, int Reason, ref int Cancel)
 		{
 			if (this.m_ChangeDiskDelegate != null)
 			{
-				this.m_ChangeDiskDelegate(args0, args1, args2, ref args3);
+				this.m_ChangeDiskDelegate(Drive, DiskNo, Reason, ref Cancel);
 			}
 		}
 
-		public void GetData(string args0, ref object args1, ref int args2)
+		public void GetData(string Filename, ref object DataToCompress, ref int EndOfData)
 		{
 			if (this.m_GetDataDelegate != null)
 			{
-				this.m_GetDataDelegate(args0, ref args1, ref args2);
+				this.m_GetDataDelegate(Filename, ref DataToCompress, ref EndOfData);
 			}
 		}
 
-		public void UnzipPreprocessFile(ref string args0, ref DateTime args1, ref int args2, ref int args3)
+		public void UnzipPreprocessFile(ref string Filename, ref DateTime FileDate, ref int FileAttrib, ref int Cancel)
 		{
 			if (this.m_UnzipPreprocessFileDelegate != null)
 			{
-				this.m_UnzipPreprocessFileDelegate(ref args0, ref args1, ref args2, ref args3);
+				this.m_UnzipPreprocessFileDelegate(ref Filename, ref FileDate, ref FileAttrib, ref Cancel);
 			}
 		}
 
-		public void ZipPreprocessFile(ref string args0, ref DateTime args1, ref int args2, ref string args3, ref int args4)
+		public void ZipPreprocessFile(ref string Filename, ref DateTime FileDate, ref int FileAttrib, ref string FileComment, ref int Cancel)
 		{
 			if (this.m_ZipPreprocessFileDelegate != null)
 			{
-				this.m_ZipPreprocessFileDelegate(ref args0, ref args1, ref args2, ref args3, ref args4);
+				this.m_ZipPreprocessFileDelegate(ref Filename, ref FileDate, ref FileAttrib, ref FileComment, ref Cancel);
 			}
 		}
 
-		public void OverallStatus(string args0, int args1, ref int args2)
+		public void OverallStatus(string Filename, int Progress, ref int Cancel)
 		{
 			if (this.m_OverallStatusDelegate != null)
 			{
-				this.m_OverallStatusDelegate(args0, args1, ref args2);
+				this.m_OverallStatusDelegate(Filename, Progress, ref Cancel);
 			}
 		}
 
-		public void DataIn(string args0, int args1, object args2, ref int args3, int args4)
+		public void DataIn(string Filename, int Position, object UncompressedData, ref int Cancel, int EndOfData)
 		{
 			if (this.m_DataInDelegate != null)
 			{
-				this.m_DataInDelegate(args0, args1, args2, ref args3, args4);
+				this.m_DataInDelegate(Filename, Position, UncompressedData, ref Cancel, EndOfData);
 			}
 		}
 
-		public void Status(string args0, int args1, ref int args2)
+		public void Status(string Filename, int Progress, ref int Cancel)
 		{
 			if (this.m_StatusDelegate != null)
 			{
-				this.m_StatusDelegate(args0, args1, ref args2);
+				this.m_StatusDelegate(Filename, Progress, ref Cancel);
 			}
 		}
 
@@ -123,12 +123,12 @@ namespace EvvoDor
 		/// </summary>
 		private void Init()
 		{
-			System.Runtime.InteropServices.UCOMIConnectionPoint cP = null;
+			System.Runtime.InteropServices.UCOMIConnectionPoint connectionPoint = null;
 			// The interface ID of the outgoing event interface. The component hands back the
 			// connection point that fires those events.
 			Guid guid = typeof(_IEvvotraZIPCtrlEvents).GUID;
-			this.m_ConnectionPointContainer.FindConnectionPoint(ref guid, out cP);
-			this.m_ConnectionPoint = cP;
+			this.m_ConnectionPointContainer.FindConnectionPoint(ref guid, out connectionPoint);
+			this.m_ConnectionPoint = connectionPoint;
 			this.m_aEventSinkHelpers = new System.Collections.ArrayList();
 		}
 
@@ -145,16 +145,16 @@ namespace EvvoDor
 				// Each handler gets its own helper and its own Advise connection, so the component
 				// calls every helper for every event. Only this helper's one non-null delegate
 				// field makes it react.
-				_IEvvotraZIPCtrlEvents_SinkHelper iEvvotraZIPCtrlEvents_SinkHelper = new _IEvvotraZIPCtrlEvents_SinkHelper();
+				_IEvvotraZIPCtrlEvents_SinkHelper sinkHelper = new _IEvvotraZIPCtrlEvents_SinkHelper();
 				int dwCookie;
 				// Advise runs before the helper is stored. If Advise throws, the list and the
 				// handler are left untouched.
-				this.m_ConnectionPoint.Advise(iEvvotraZIPCtrlEvents_SinkHelper, out dwCookie);
+				this.m_ConnectionPoint.Advise(sinkHelper, out dwCookie);
 				// The cookie is the only handle Unadvise accepts, so it must be kept with the
 				// helper.
-				iEvvotraZIPCtrlEvents_SinkHelper.m_dwCookie = dwCookie;
-				iEvvotraZIPCtrlEvents_SinkHelper.m_ChangeDiskDelegate = handler;
-				this.m_aEventSinkHelpers.Add(iEvvotraZIPCtrlEvents_SinkHelper);
+				sinkHelper.m_dwCookie = dwCookie;
+				sinkHelper.m_ChangeDiskDelegate = handler;
+				this.m_aEventSinkHelpers.Add(sinkHelper);
 			}
 		}
 
@@ -172,13 +172,13 @@ namespace EvvoDor
 				int count = this.m_aEventSinkHelpers == null ? 0 : this.m_aEventSinkHelpers.Count;
 				for (int i = 0; i < count; i++)
 				{
-					_IEvvotraZIPCtrlEvents_SinkHelper iEvvotraZIPCtrlEvents_SinkHelper = (_IEvvotraZIPCtrlEvents_SinkHelper)this.m_aEventSinkHelpers[i];
-					if (iEvvotraZIPCtrlEvents_SinkHelper.m_ChangeDiskDelegate != null && iEvvotraZIPCtrlEvents_SinkHelper.m_ChangeDiskDelegate.Equals(handler))
+					_IEvvotraZIPCtrlEvents_SinkHelper sinkHelper = (_IEvvotraZIPCtrlEvents_SinkHelper)this.m_aEventSinkHelpers[i];
+					if (sinkHelper.m_ChangeDiskDelegate != null && sinkHelper.m_ChangeDiskDelegate.Equals(handler))
 					{
 						// The helper leaves the list before Unadvise. If Unadvise throws, the list
 						// no longer holds a helper whose cookie may still be live.
 						this.m_aEventSinkHelpers.RemoveAt(i);
-						this.m_ConnectionPoint.Unadvise(iEvvotraZIPCtrlEvents_SinkHelper.m_dwCookie);
+						this.m_ConnectionPoint.Unadvise(sinkHelper.m_dwCookie);
 						// Once the last helper is gone, the connection point and list are dropped,
 						// so the next add runs Init again and fetches a fresh connection point.
 						if (count == 1)
@@ -202,12 +202,12 @@ namespace EvvoDor
 				{
 					this.Init();
 				}
-				_IEvvotraZIPCtrlEvents_SinkHelper iEvvotraZIPCtrlEvents_SinkHelper = new _IEvvotraZIPCtrlEvents_SinkHelper();
+				_IEvvotraZIPCtrlEvents_SinkHelper sinkHelper = new _IEvvotraZIPCtrlEvents_SinkHelper();
 				int dwCookie;
-				this.m_ConnectionPoint.Advise(iEvvotraZIPCtrlEvents_SinkHelper, out dwCookie);
-				iEvvotraZIPCtrlEvents_SinkHelper.m_dwCookie = dwCookie;
-				iEvvotraZIPCtrlEvents_SinkHelper.m_GetDataDelegate = handler;
-				this.m_aEventSinkHelpers.Add(iEvvotraZIPCtrlEvents_SinkHelper);
+				this.m_ConnectionPoint.Advise(sinkHelper, out dwCookie);
+				sinkHelper.m_dwCookie = dwCookie;
+				sinkHelper.m_GetDataDelegate = handler;
+				this.m_aEventSinkHelpers.Add(sinkHelper);
 			}
 		}
 
@@ -218,11 +218,11 @@ namespace EvvoDor
 				int count = this.m_aEventSinkHelpers == null ? 0 : this.m_aEventSinkHelpers.Count;
 				for (int i = 0; i < count; i++)
 				{
-					_IEvvotraZIPCtrlEvents_SinkHelper iEvvotraZIPCtrlEvents_SinkHelper = (_IEvvotraZIPCtrlEvents_SinkHelper)this.m_aEventSinkHelpers[i];
-					if (iEvvotraZIPCtrlEvents_SinkHelper.m_GetDataDelegate != null && iEvvotraZIPCtrlEvents_SinkHelper.m_GetDataDelegate.Equals(handler))
+					_IEvvotraZIPCtrlEvents_SinkHelper sinkHelper = (_IEvvotraZIPCtrlEvents_SinkHelper)this.m_aEventSinkHelpers[i];
+					if (sinkHelper.m_GetDataDelegate != null && sinkHelper.m_GetDataDelegate.Equals(handler))
 					{
 						this.m_aEventSinkHelpers.RemoveAt(i);
-						this.m_ConnectionPoint.Unadvise(iEvvotraZIPCtrlEvents_SinkHelper.m_dwCookie);
+						this.m_ConnectionPoint.Unadvise(sinkHelper.m_dwCookie);
 						if (count == 1)
 						{
 							this.m_ConnectionPoint = null;
@@ -242,12 +242,12 @@ namespace EvvoDor
 				{
 					this.Init();
 				}
-				_IEvvotraZIPCtrlEvents_SinkHelper iEvvotraZIPCtrlEvents_SinkHelper = new _IEvvotraZIPCtrlEvents_SinkHelper();
+				_IEvvotraZIPCtrlEvents_SinkHelper sinkHelper = new _IEvvotraZIPCtrlEvents_SinkHelper();
 				int dwCookie;
-				this.m_ConnectionPoint.Advise(iEvvotraZIPCtrlEvents_SinkHelper, out dwCookie);
-				iEvvotraZIPCtrlEvents_SinkHelper.m_dwCookie = dwCookie;
-				iEvvotraZIPCtrlEvents_SinkHelper.m_UnzipPreprocessFileDelegate = handler;
-				this.m_aEventSinkHelpers.Add(iEvvotraZIPCtrlEvents_SinkHelper);
+				this.m_ConnectionPoint.Advise(sinkHelper, out dwCookie);
+				sinkHelper.m_dwCookie = dwCookie;
+				sinkHelper.m_UnzipPreprocessFileDelegate = handler;
+				this.m_aEventSinkHelpers.Add(sinkHelper);
 			}
 		}
 
@@ -258,11 +258,11 @@ namespace EvvoDor
 				int count = this.m_aEventSinkHelpers == null ? 0 : this.m_aEventSinkHelpers.Count;
 				for (int i = 0; i < count; i++)
 				{
-					_IEvvotraZIPCtrlEvents_SinkHelper iEvvotraZIPCtrlEvents_SinkHelper = (_IEvvotraZIPCtrlEvents_SinkHelper)this.m_aEventSinkHelpers[i];
-					if (iEvvotraZIPCtrlEvents_SinkHelper.m_UnzipPreprocessFileDelegate != null && iEvvotraZIPCtrlEvents_SinkHelper.m_UnzipPreprocessFileDelegate.Equals(handler))
+					_IEvvotraZIPCtrlEvents_SinkHelper sinkHelper = (_IEvvotraZIPCtrlEvents_SinkHelper)this.m_aEventSinkHelpers[i];
+					if (sinkHelper.m_UnzipPreprocessFileDelegate != null && sinkHelper.m_UnzipPreprocessFileDelegate.Equals(handler))
 					{
 						this.m_aEventSinkHelpers.RemoveAt(i);
-						this.m_ConnectionPoint.Unadvise(iEvvotraZIPCtrlEvents_SinkHelper.m_dwCookie);
+						this.m_ConnectionPoint.Unadvise(sinkHelper.m_dwCookie);
 						if (count == 1)
 						{
 							this.m_ConnectionPoint = null;
@@ -282,12 +282,12 @@ namespace EvvoDor
 				{
 					this.Init();
 				}
-				_IEvvotraZIPCtrlEvents_SinkHelper iEvvotraZIPCtrlEvents_SinkHelper = new _IEvvotraZIPCtrlEvents_SinkHelper();
+				_IEvvotraZIPCtrlEvents_SinkHelper sinkHelper = new _IEvvotraZIPCtrlEvents_SinkHelper();
 				int dwCookie;
-				this.m_ConnectionPoint.Advise(iEvvotraZIPCtrlEvents_SinkHelper, out dwCookie);
-				iEvvotraZIPCtrlEvents_SinkHelper.m_dwCookie = dwCookie;
-				iEvvotraZIPCtrlEvents_SinkHelper.m_ZipPreprocessFileDelegate = handler;
-				this.m_aEventSinkHelpers.Add(iEvvotraZIPCtrlEvents_SinkHelper);
+				this.m_ConnectionPoint.Advise(sinkHelper, out dwCookie);
+				sinkHelper.m_dwCookie = dwCookie;
+				sinkHelper.m_ZipPreprocessFileDelegate = handler;
+				this.m_aEventSinkHelpers.Add(sinkHelper);
 			}
 		}
 
@@ -298,11 +298,11 @@ namespace EvvoDor
 				int count = this.m_aEventSinkHelpers == null ? 0 : this.m_aEventSinkHelpers.Count;
 				for (int i = 0; i < count; i++)
 				{
-					_IEvvotraZIPCtrlEvents_SinkHelper iEvvotraZIPCtrlEvents_SinkHelper = (_IEvvotraZIPCtrlEvents_SinkHelper)this.m_aEventSinkHelpers[i];
-					if (iEvvotraZIPCtrlEvents_SinkHelper.m_ZipPreprocessFileDelegate != null && iEvvotraZIPCtrlEvents_SinkHelper.m_ZipPreprocessFileDelegate.Equals(handler))
+					_IEvvotraZIPCtrlEvents_SinkHelper sinkHelper = (_IEvvotraZIPCtrlEvents_SinkHelper)this.m_aEventSinkHelpers[i];
+					if (sinkHelper.m_ZipPreprocessFileDelegate != null && sinkHelper.m_ZipPreprocessFileDelegate.Equals(handler))
 					{
 						this.m_aEventSinkHelpers.RemoveAt(i);
-						this.m_ConnectionPoint.Unadvise(iEvvotraZIPCtrlEvents_SinkHelper.m_dwCookie);
+						this.m_ConnectionPoint.Unadvise(sinkHelper.m_dwCookie);
 						if (count == 1)
 						{
 							this.m_ConnectionPoint = null;
@@ -322,12 +322,12 @@ namespace EvvoDor
 				{
 					this.Init();
 				}
-				_IEvvotraZIPCtrlEvents_SinkHelper iEvvotraZIPCtrlEvents_SinkHelper = new _IEvvotraZIPCtrlEvents_SinkHelper();
+				_IEvvotraZIPCtrlEvents_SinkHelper sinkHelper = new _IEvvotraZIPCtrlEvents_SinkHelper();
 				int dwCookie;
-				this.m_ConnectionPoint.Advise(iEvvotraZIPCtrlEvents_SinkHelper, out dwCookie);
-				iEvvotraZIPCtrlEvents_SinkHelper.m_dwCookie = dwCookie;
-				iEvvotraZIPCtrlEvents_SinkHelper.m_OverallStatusDelegate = handler;
-				this.m_aEventSinkHelpers.Add(iEvvotraZIPCtrlEvents_SinkHelper);
+				this.m_ConnectionPoint.Advise(sinkHelper, out dwCookie);
+				sinkHelper.m_dwCookie = dwCookie;
+				sinkHelper.m_OverallStatusDelegate = handler;
+				this.m_aEventSinkHelpers.Add(sinkHelper);
 			}
 		}
 
@@ -338,11 +338,11 @@ namespace EvvoDor
 				int count = this.m_aEventSinkHelpers == null ? 0 : this.m_aEventSinkHelpers.Count;
 				for (int i = 0; i < count; i++)
 				{
-					_IEvvotraZIPCtrlEvents_SinkHelper iEvvotraZIPCtrlEvents_SinkHelper = (_IEvvotraZIPCtrlEvents_SinkHelper)this.m_aEventSinkHelpers[i];
-					if (iEvvotraZIPCtrlEvents_SinkHelper.m_OverallStatusDelegate != null && iEvvotraZIPCtrlEvents_SinkHelper.m_OverallStatusDelegate.Equals(handler))
+					_IEvvotraZIPCtrlEvents_SinkHelper sinkHelper = (_IEvvotraZIPCtrlEvents_SinkHelper)this.m_aEventSinkHelpers[i];
+					if (sinkHelper.m_OverallStatusDelegate != null && sinkHelper.m_OverallStatusDelegate.Equals(handler))
 					{
 						this.m_aEventSinkHelpers.RemoveAt(i);
-						this.m_ConnectionPoint.Unadvise(iEvvotraZIPCtrlEvents_SinkHelper.m_dwCookie);
+						this.m_ConnectionPoint.Unadvise(sinkHelper.m_dwCookie);
 						if (count == 1)
 						{
 							this.m_ConnectionPoint = null;
@@ -362,12 +362,12 @@ namespace EvvoDor
 				{
 					this.Init();
 				}
-				_IEvvotraZIPCtrlEvents_SinkHelper iEvvotraZIPCtrlEvents_SinkHelper = new _IEvvotraZIPCtrlEvents_SinkHelper();
+				_IEvvotraZIPCtrlEvents_SinkHelper sinkHelper = new _IEvvotraZIPCtrlEvents_SinkHelper();
 				int dwCookie;
-				this.m_ConnectionPoint.Advise(iEvvotraZIPCtrlEvents_SinkHelper, out dwCookie);
-				iEvvotraZIPCtrlEvents_SinkHelper.m_dwCookie = dwCookie;
-				iEvvotraZIPCtrlEvents_SinkHelper.m_DataInDelegate = handler;
-				this.m_aEventSinkHelpers.Add(iEvvotraZIPCtrlEvents_SinkHelper);
+				this.m_ConnectionPoint.Advise(sinkHelper, out dwCookie);
+				sinkHelper.m_dwCookie = dwCookie;
+				sinkHelper.m_DataInDelegate = handler;
+				this.m_aEventSinkHelpers.Add(sinkHelper);
 			}
 		}
 
@@ -378,11 +378,11 @@ namespace EvvoDor
 				int count = this.m_aEventSinkHelpers == null ? 0 : this.m_aEventSinkHelpers.Count;
 				for (int i = 0; i < count; i++)
 				{
-					_IEvvotraZIPCtrlEvents_SinkHelper iEvvotraZIPCtrlEvents_SinkHelper = (_IEvvotraZIPCtrlEvents_SinkHelper)this.m_aEventSinkHelpers[i];
-					if (iEvvotraZIPCtrlEvents_SinkHelper.m_DataInDelegate != null && iEvvotraZIPCtrlEvents_SinkHelper.m_DataInDelegate.Equals(handler))
+					_IEvvotraZIPCtrlEvents_SinkHelper sinkHelper = (_IEvvotraZIPCtrlEvents_SinkHelper)this.m_aEventSinkHelpers[i];
+					if (sinkHelper.m_DataInDelegate != null && sinkHelper.m_DataInDelegate.Equals(handler))
 					{
 						this.m_aEventSinkHelpers.RemoveAt(i);
-						this.m_ConnectionPoint.Unadvise(iEvvotraZIPCtrlEvents_SinkHelper.m_dwCookie);
+						this.m_ConnectionPoint.Unadvise(sinkHelper.m_dwCookie);
 						if (count == 1)
 						{
 							this.m_ConnectionPoint = null;
@@ -402,12 +402,12 @@ namespace EvvoDor
 				{
 					this.Init();
 				}
-				_IEvvotraZIPCtrlEvents_SinkHelper iEvvotraZIPCtrlEvents_SinkHelper = new _IEvvotraZIPCtrlEvents_SinkHelper();
+				_IEvvotraZIPCtrlEvents_SinkHelper sinkHelper = new _IEvvotraZIPCtrlEvents_SinkHelper();
 				int dwCookie;
-				this.m_ConnectionPoint.Advise(iEvvotraZIPCtrlEvents_SinkHelper, out dwCookie);
-				iEvvotraZIPCtrlEvents_SinkHelper.m_dwCookie = dwCookie;
-				iEvvotraZIPCtrlEvents_SinkHelper.m_StatusDelegate = handler;
-				this.m_aEventSinkHelpers.Add(iEvvotraZIPCtrlEvents_SinkHelper);
+				this.m_ConnectionPoint.Advise(sinkHelper, out dwCookie);
+				sinkHelper.m_dwCookie = dwCookie;
+				sinkHelper.m_StatusDelegate = handler;
+				this.m_aEventSinkHelpers.Add(sinkHelper);
 			}
 		}
 
@@ -418,11 +418,11 @@ namespace EvvoDor
 				int count = this.m_aEventSinkHelpers == null ? 0 : this.m_aEventSinkHelpers.Count;
 				for (int i = 0; i < count; i++)
 				{
-					_IEvvotraZIPCtrlEvents_SinkHelper iEvvotraZIPCtrlEvents_SinkHelper = (_IEvvotraZIPCtrlEvents_SinkHelper)this.m_aEventSinkHelpers[i];
-					if (iEvvotraZIPCtrlEvents_SinkHelper.m_StatusDelegate != null && iEvvotraZIPCtrlEvents_SinkHelper.m_StatusDelegate.Equals(handler))
+					_IEvvotraZIPCtrlEvents_SinkHelper sinkHelper = (_IEvvotraZIPCtrlEvents_SinkHelper)this.m_aEventSinkHelpers[i];
+					if (sinkHelper.m_StatusDelegate != null && sinkHelper.m_StatusDelegate.Equals(handler))
 					{
 						this.m_aEventSinkHelpers.RemoveAt(i);
-						this.m_ConnectionPoint.Unadvise(iEvvotraZIPCtrlEvents_SinkHelper.m_dwCookie);
+						this.m_ConnectionPoint.Unadvise(sinkHelper.m_dwCookie);
 						if (count == 1)
 						{
 							this.m_ConnectionPoint = null;
