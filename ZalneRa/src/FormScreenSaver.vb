@@ -208,7 +208,7 @@ L0:
         SyncLock FileList
 
             For i As Int32 = 1 To FileList.Rows - 1 'Skip header
-                FileList.Row = CInt(i)
+                FileList.Row = i
                 If GetData(ColDownload) = "Yes" Then Exit For
                 If GetData(ColDownload) = "No" And (i = FileList.Rows - 1) Then Return Nothing
             Next
@@ -365,12 +365,12 @@ L0:
         HideCol(ColExecute)
         HideCol(ColSubfiles)
         'RESIZE COLUMNS
-        FileList.ColWidth(0, 0) = CInt(275 * 9)
-        FileList.ColWidth(7, 0) = CInt(95 * 9)
-        FileList.ColWidth(10, 0) = CInt(95 * 9)
-        FileList.ColWidth(11, 0) = 825
-        FileList.ColAlignment(11) = 3
-        FileList.ColAlignment(10) = 3
+        FileList.ColWidth(ColFileName, 0) = 275 * 9
+        FileList.ColWidth(ColDisplaySize, 0) = 95 * 9
+        FileList.ColWidth(ColStatus, 0) = 95 * 9
+        FileList.ColWidth(ColDownload, 0) = 825
+        FileList.ColAlignment(ColDownload) = 3
+        FileList.ColAlignment(ColStatus) = 3
 
     End Sub
 
@@ -405,7 +405,7 @@ L0:
 
         Dim qx As Int64 = 0
 
-        qx = SystemParametersInfo(97, -1, qx, 0)
+        qx = SystemParametersInfo(SPI_SCREENSAVERRUNNING, -1, qx, 0)
         qx = ShowCursor(0)
 
         Log("Screen Saver Running")
@@ -1188,7 +1188,7 @@ L0:
 
         Dim Arg As Int64
         If Preview = False Then
-            Arg = SystemParametersInfo(97, 0, Arg, 0)
+            Arg = SystemParametersInfo(SPI_SCREENSAVERRUNNING, 0, Arg, 0)
             Arg = ShowCursor(True)
             Me.Hide()
         End If
