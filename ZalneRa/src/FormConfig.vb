@@ -146,7 +146,7 @@ L0:
 
     End Sub
 
-    Private Sub RadioButton1_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SpecifiedTime.CheckedChanged
+    Private Sub SpecifiedTime_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SpecifiedTime.CheckedChanged
         LimitStart.Enabled = True
         LimitEnd.Enabled = True
         ' Setting Text on a DropDownList selects the matching item, which fires

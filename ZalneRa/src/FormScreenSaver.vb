@@ -797,7 +797,7 @@ L0:
 
         Dim Line As String
         Dim Equation As String
-        Dim Resolution As Int32
+        Dim ExpectedSize As Int32
         Dim DisplaySize As String
 
         Dim FileName As String
@@ -844,7 +844,7 @@ L0:
         FileName = DirStrip(FileName)
 
         Equation = FileName
-        Resolution = CInt(FileSize)
+        ExpectedSize = CInt(FileSize)
 
         'Modified variable to account for times not in UTC
         Dim DateNum As Date = DateTime.Parse(FileDate)
@@ -856,7 +856,7 @@ L0:
         'Addon to account for Key Files
         If Key <> "" Then
             Equation = DirStrip(Key)
-            Resolution = CInt(KeySize)
+            ExpectedSize = CInt(KeySize)
             'Modified variable to account for times not in UTC
             DateNum = DateTime.Parse(KeyDate)
         End If
@@ -882,10 +882,10 @@ L0:
 
             Dim DateUpdated As Date = IO.File.GetCreationTime(File)
             Dim FileOnDisk As Int32 = CInt(fi.Length)
-            If Resolution > FileOnDisk Then Line = "Partial"
-            If Resolution < FileOnDisk Then Line = "Unknown"
+            If ExpectedSize > FileOnDisk Then Line = "Partial"
+            If ExpectedSize < FileOnDisk Then Line = "Unknown"
             'else existing file is older, newer, or same date
-            If Resolution = FileOnDisk Then
+            If ExpectedSize = FileOnDisk Then
 
                 If DateNum > DateUpdated Then Line = "Old"
                 If DateNum <= DateUpdated Then Line = "Match"
@@ -1172,7 +1172,7 @@ L0:
         RegisterMove()
     End Sub
 
-    Sub MouseEventHandler(ByVal Sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseMove
+    Sub Form_MouseMove(ByVal Sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseMove
         RegisterMove()
     End Sub
 
