@@ -42,10 +42,10 @@ Public Class Mypoint
 
     Sub Move()
         Dim c As Integer 'counter
-        Dim r As Double
-        Dim g As Double
-        Dim b As Double
-        Dim xcolor As Double
+        Dim alpha As Double
+        Dim green As Double
+        Dim red As Double
+        Dim blue As Double
         Dim t As Integer
 
         If Active = False Then
@@ -96,17 +96,17 @@ Public Class Mypoint
             ' Left of centre the alpha would be negative, which Color.FromArgb rejects; clamped
             ' points are invisible.
             If t < 0 Then t = 0
-            ' r is the alpha: lx 800 and x 600 gives 200/400*255 = 127.5.
-            r = t / (lx / 2) * 255
-            b = y(c) / ly * 255
-            g = 255 - y(c) / ly * 255
-            xcolor = x(c) / lx * 255
+            ' The alpha: lx 800 and x 600 gives 200/400*255 = 127.5.
+            alpha = t / (lx / 2) * 255
+            red = y(c) / ly * 255
+            green = 255 - y(c) / ly * 255
+            blue = x(c) / lx * 255
 
             ' Points 0 to 50 are black, fading by alpha only.
             If c < NumPoints / 2 Then
-                colors(c) = Color.FromArgb(r, 0, 0, 0)
+                colors(c) = Color.FromArgb(alpha, 0, 0, 0)
             Else
-                colors(c) = Color.FromArgb(r, b, g, xcolor)
+                colors(c) = Color.FromArgb(alpha, red, green, blue)
             End If
 
         Next c
@@ -121,16 +121,13 @@ Public Class Mypoint
             Exit Sub
         End If
 
-        For c = 0 To NumPoints
-        Next c
-
         ' Positions advance before each draw.
         Move()
 
         For c = 0 To NumPoints
-            Using BrushLine As New Pen(colors(c))
+            Using PointPen As New Pen(colors(c))
                 ' A one-pixel vertical line marks each point.
-                gs.DrawLine(BrushLine, x(c), y(c), x(c), y(c) - 1)
+                gs.DrawLine(PointPen, x(c), y(c), x(c), y(c) - 1)
             End Using
         Next c
 
