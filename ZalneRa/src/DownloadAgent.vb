@@ -124,17 +124,15 @@ Partial Public Class DownloadAgent
 
 		Dim DLRequest As System.Net.WebRequest, DLResponse As System.Net.WebResponse
 		Dim DataStream As System.IO.Stream
-		Dim DataStreamRead As System.IO.StreamReader
 		Dim DataBuffer() As Byte
 		Dim BytesRead As Integer = -1
 		Dim StreamToSaveTo As System.IO.FileStream
 		Dim AsyncDLResult As IAsyncResult
-		Dim objRead, objWrite As Object
-		Dim TempFilename As Object = Directory & "temp" & ID.ToString & ".mtdat"
+		Dim WriteResult As IAsyncResult
+		Dim TempFilename As String = Directory & "temp" & ID.ToString & ".mtdat"
 		Downloaded = 0
 
 		DLRequest = System.Net.WebRequest.Create(URL)
-		Dim DLObject As Object = Now
 		LastSec = Now
 
 		' Begin the asynchronous request for the response.
@@ -143,7 +141,7 @@ Partial Public Class DownloadAgent
 		DataStream = DLResponse.GetResponseStream
 
 		' Delete if already exists
-		System.IO.File.Delete(CStr(TempFilename))
+		System.IO.File.Delete(TempFilename)
 		System.IO.File.Delete(Directory & Filename)
 
 		' Read the stream in 8192 byte buffers until end has been reached
@@ -151,15 +149,14 @@ Partial Public Class DownloadAgent
 		Started = Now
 
 		BandwidthSize = 0
-		DataStreamRead = New System.IO.StreamReader(DataStream)
-		StreamToSaveTo = New System.IO.FileStream(CStr(TempFilename), System.IO.FileMode.Append)
+		StreamToSaveTo = New System.IO.FileStream(TempFilename, System.IO.FileMode.Append)
 
 		Do Until BytesRead = 0
 			System.Windows.Forms.Application.DoEvents()
 
 			ReDim DataBuffer(8192)
-			BytesRead = DataStream.EndRead(DataStream.BeginRead(DataBuffer, 0, 8192, Nothing, objRead))
-			objWrite = StreamToSaveTo.BeginWrite(DataBuffer, 0, BytesRead, Nothing, Nothing)
+			BytesRead = DataStream.EndRead(DataStream.BeginRead(DataBuffer, 0, 8192, Nothing, Nothing))
+			WriteResult = StreamToSaveTo.BeginWrite(DataBuffer, 0, BytesRead, Nothing, Nothing)
 
 			Downloaded += BytesRead
 			DLManager.ReportDownload(BytesRead)
@@ -176,13 +173,13 @@ Partial Public Class DownloadAgent
 				Estimate = CLng(((FileSize - Downloaded) / 1024) / Bandwidth)
 			End If
 			TimeElapsed = " Elapsed: " & Elapsed
-			StreamToSaveTo.EndWrite(CType(objWrite, IAsyncResult))
+			StreamToSaveTo.EndWrite(WriteResult)
 		Loop
 
 		DLResponse.Close()
 		StreamToSaveTo.Close()
 
-		System.IO.File.Move(CStr(TempFilename), Directory & Filename)
+		System.IO.File.Move(TempFilename, Directory & Filename)
 		System.IO.File.SetCreationTime(Directory & Filename, FileDate)
 
 		If Execute = True Then Shell(Directory & Filename)

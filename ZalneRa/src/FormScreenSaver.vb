@@ -639,7 +639,6 @@ L0:
 
         Dim Response As HttpWebResponse
         Dim Stream As Stream
-        Dim StreamRead As StreamReader
 
         Dim asyncRequest As IAsyncResult
         asyncRequest = ZipRequest.BeginGetResponse(Nothing, Nothing)
@@ -649,8 +648,6 @@ L0:
         Stream = Response.GetResponseStream
 
         If File.Exists("index.mtz") Then File.Delete("index.mtz")
-
-        StreamRead = New StreamReader(Stream)
 
         Dim SR As New FileStream("index.mtz", FileMode.Append)
 
