@@ -9,18 +9,18 @@ Public Class XMLDoc
     Function TagExtract(ByVal Tag As String, ByRef Source As String) As String
         Dim TagEnd As Integer
         Dim TextLen As Integer
-        Dim HtmlTag As String
+        Dim CloseTag As String
         Dim t As Integer
         Dim l As Integer
 
         If Source <> "" And Tag <> "" Then
-            HtmlTag = "</" & Mid(Tag, 2)
+            CloseTag = "</" & Mid(Tag, 2)
             t = InStr(1, Source, Tag, CompareMethod.Text)
-            If t <> 0 AndAlso InStr(t, Source, HtmlTag, CompareMethod.Text) <> 0 Then
+            If t <> 0 AndAlso InStr(t, Source, CloseTag, CompareMethod.Text) <> 0 Then
                 t = t + Len(Tag)
-                TagEnd = InStr(t, Source, HtmlTag, CompareMethod.Text)
+                TagEnd = InStr(t, Source, CloseTag, CompareMethod.Text)
                 TextLen = TagEnd - t
-                l = TagEnd + Len(HtmlTag)
+                l = TagEnd + Len(CloseTag)
                 TagExtract = Mid(Source, t, TextLen)
                 Source = Mid(Source, 1, t - 1 - Len(Tag)) & Mid(Source, l)
             End If
@@ -48,10 +48,10 @@ Public Class XMLDoc
     End Function
 
     Function TagFind(ByVal Tag As String, ByVal Source As String) As Boolean
-        Dim Text As String
+        Dim Position As Integer
         If Source <> "" And Tag <> "" Then
-            Text = InStr(1, Source, Tag, CompareMethod.Text)
-            If Text <> 0 Then
+            Position = InStr(1, Source, Tag, CompareMethod.Text)
+            If Position <> 0 Then
                 TagFind = True
             Else
                 TagFind = False
