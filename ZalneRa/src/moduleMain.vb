@@ -12,7 +12,6 @@ Module moduleMain
     Public Sub Main()
 
         Dim h As IntPtr
-        Dim i As Integer
         Dim frmScreenSaver As FormScreenSaver
         Dim frmConfig As FormConfig
         Dim frmPassword As FormConfig
@@ -30,8 +29,7 @@ Module moduleMain
 
         'Check is the screen saver is already running
         h = FindWindow(Nothing, WindowName)
-        i = h.ToInt32
-        If i <> 0 Then Exit Sub
+        If h <> IntPtr.Zero Then Exit Sub
 
         'Tells windows we're running (changes a systemwide flag)
         h = SystemParametersInfo(SPI_SCREENSAVERRUNNING, True, h, 0)
