@@ -649,20 +649,20 @@ L0:
 
         If File.Exists("index.mtz") Then File.Delete("index.mtz")
 
-        Dim SR As New FileStream("index.mtz", FileMode.Append)
+        Dim LocalCopy As New FileStream("index.mtz", FileMode.Append)
 
         Dim buf() As Byte
-        Dim Aval As IAsyncResult
+        Dim WriteResult As IAsyncResult
 
         Do Until bytesRead = 0
             ReDim buf(131072)
             bytesRead = Stream.EndRead(Stream.BeginRead(buf, 0, 131072, Nothing, Nothing))
-            Aval = SR.BeginWrite(buf, 0, bytesRead, Nothing, Nothing)
-            SR.EndWrite(Aval)
+            WriteResult = LocalCopy.BeginWrite(buf, 0, bytesRead, Nothing, Nothing)
+            LocalCopy.EndWrite(WriteResult)
         Loop
 
         Response.Close()
-        SR.Close()
+        LocalCopy.Close()
 
         Dim ziploc As String = Directory.GetCurrentDirectory & "\index.mtz"
         Dim mtfloc As String = Directory.GetCurrentDirectory & "\index.mtf"
@@ -699,7 +699,7 @@ L0:
         On Error GoTo -1
         On Error Resume Next
         If Response IsNot Nothing Then Response.Close()
-        If SR IsNot Nothing Then SR.Close()
+        If LocalCopy IsNot Nothing Then LocalCopy.Close()
         ZipEngine.Close()
 
         Return ""
