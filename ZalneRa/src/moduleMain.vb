@@ -14,7 +14,7 @@ Module moduleMain
         Dim h As IntPtr
         Dim frmScreenSaver As FormScreenSaver
         Dim frmConfig As FormConfig
-        Dim frmPassword As FormConfig
+        Dim frmDefaultConfig As FormConfig
 
         Dim mode As String    '/s = full screen (-s)       (default)
         '/c = configuration  (-c)
@@ -51,8 +51,8 @@ Module moduleMain
         Else
             'Passed parameters are incorrect or not present,
             'display the configuration
-            frmPassword = New FormConfig 'Create a new instance of our form
-            frmPassword.ShowDialog()
+            frmDefaultConfig = New FormConfig 'Create a new instance of our form
+            frmDefaultConfig.ShowDialog()
         End If
 
         'Tells windows we're no longer running
