@@ -16,9 +16,9 @@ Public Class XMLDoc
         If Source <> "" And Tag <> "" Then
             CloseTag = "</" & Mid(Tag, 2)
             t = InStr(1, Source, Tag, CompareMethod.Text)
-            If t <> 0 AndAlso InStr(t, Source, CloseTag, CompareMethod.Text) <> 0 Then
+            If t <> 0 Then TagEnd = InStr(t + Len(Tag), Source, CloseTag, CompareMethod.Text)
+            If TagEnd <> 0 Then
                 t = t + Len(Tag)
-                TagEnd = InStr(t, Source, CloseTag, CompareMethod.Text)
                 TextLen = TagEnd - t
                 l = TagEnd + Len(CloseTag)
                 TagExtract = Mid(Source, t, TextLen)
